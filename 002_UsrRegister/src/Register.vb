@@ -208,7 +208,7 @@ Public Class Register
             sNo = sMatchIn
 
             For iCnt As Short = 1 To 9
-                If InStr(1, sNo, iCnt) > 0 Then
+                If InStr(1, sNo, iCnt & "") > 0 Then
                     sReturn = sReturn & iCnt
                     sNo = Replace(sNo, iCnt, "")
                 End If

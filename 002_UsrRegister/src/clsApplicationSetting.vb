@@ -5,11 +5,11 @@ Public Class clsApplicationSetting
     Public Setting_File_Path As String = "Application_Info.ini"
 
     '取得寫入系統設定檔(INI)的API
-    Private Declare Unicode Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringW" (ByVal lpApplicationName As String, ByVal lpKeyName As String,
-               ByVal lpString As String, ByVal lpFileName As String) As Integer
+    Private Declare Unicode Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringW" (ByVal lpApplicationName As String, <MarshalAs(UnmanagedType.LPTStr)> ByVal lpKeyName As String,
+               <MarshalAs(UnmanagedType.LPTStr)> ByVal lpString As String, ByVal lpFileName As String) As Integer
 
     '取得讀取系統設定檔(INI)的API
-    Private Declare Unicode Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringW" (ByVal lpApplicationName As String, ByVal lpKeyName As String,
+    Private Declare Unicode Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringW" (<MarshalAs(UnmanagedType.LPTStr)> ByVal lpApplicationName As String, <MarshalAs(UnmanagedType.LPTStr)> ByVal lpKeyName As String,
            ByVal lpDefault As String, ByVal lpReturnedString As String,
            ByVal nSize As Integer, ByVal lpFileName As String) As Integer
 
