@@ -3,7 +3,7 @@
 ''' Exit_Check, because Application.Exit returns and does not stop the rest of the method from
 ''' running.
 ''' </summary>
-Module ModLicense
+Public Module ModLicense
     ''' <summary>
     ''' This array is filled only on the dongle path of Check_License. It is Nothing until then.
     ''' </summary>

@@ -9,19 +9,19 @@ Public Class clsDog
     Public DogSN As Integer = 0
 
     ' Call DLL Funtions for read from Dongle
-    Declare Function DogRead_Str Lib "Win32dll" Alias "DogRead" (ByVal DogBytes As Integer, ByVal DogAddr As Integer, ByRef DogData As String) As Integer
+    Declare Function DogRead_Str Lib "Win32dll" Alias "DogRead" (ByVal DogBytes As Integer, ByVal DogAddr As Integer, ByVal DogData As String) As Integer
     Declare Function DogRead_Long Lib "Win32dll" Alias "DogRead" (ByVal DogBytes As Integer, ByVal DogAddr As Integer, ByRef DogData As Integer) As Integer
     Declare Function DogRead_Double Lib "Win32dll" Alias "DogRead" (ByVal DogBytes As Integer, ByVal DogAddr As Integer, ByRef DogData As Double) As Integer
 
     ' Call DLL Funtions for write into Dongle
-    Declare Function DogWrite_Str Lib "Win32dll" Alias "DogWrite" (ByVal DogBytes As Integer, ByVal DogAddr As Integer, ByRef DogData As String) As Integer
+    Declare Function DogWrite_Str Lib "Win32dll" Alias "DogWrite" (ByVal DogBytes As Integer, ByVal DogAddr As Integer, ByVal DogData As String) As Integer
     Declare Function DogWrite_Long Lib "Win32dll" Alias "DogWrite" (ByVal DogBytes As Integer, ByVal DogAddr As Integer, ByRef DogData As Integer) As Integer
     Declare Function DogWrite_Double Lib "Win32dll" Alias "DogWrite" (ByVal DogBytes As Integer, ByVal DogAddr As Integer, ByRef DogData As Double) As Integer
 
     Declare Function DogRead_SN Lib "Win32dll" Alias "DogRead" (ByVal DogBytes As Integer, ByVal DogAddr As Integer, ByRef DogData As Integer) As Integer
 
-    Declare Function DogRead_Str_64 Lib "Win64dll" Alias "DogRead" (ByVal DogBytes As Integer, ByVal DogAddr As Integer, ByRef DogData As String) As Integer
-    Declare Function DogWrite_Str_64 Lib "Win64dll" Alias "DogWrite" (ByVal DogBytes As Integer, ByVal DogAddr As Integer, ByRef DogData As String) As Integer
+    Declare Function DogRead_Str_64 Lib "Win64dll" Alias "DogRead" (ByVal DogBytes As Integer, ByVal DogAddr As Integer, ByVal DogData As String) As Integer
+    Declare Function DogWrite_Str_64 Lib "Win64dll" Alias "DogWrite" (ByVal DogBytes As Integer, ByVal DogAddr As Integer, ByVal DogData As String) As Integer
 
     Public Shared Function Read_Dongle_String() As String
         Dim retcode As Short
