@@ -340,7 +340,7 @@ Partial Class FrmVideo
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(520, 512)
+        Me.ClientSize = New System.Drawing.Size(980, 512)
         Me.Controls.Add(Me.TabControl1)
         Me.Controls.Add(Me.pnlFooter)
         Me.Controls.Add(Me.PicPhoto)

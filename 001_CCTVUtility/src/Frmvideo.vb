@@ -172,6 +172,7 @@ Public Class FrmVideo
             If e.Button = MouseButtons.Left Then
                 cropX = e.X
                 cropY = e.Y
+                cropWidth = 0
                 ' A new pen is made on each press with the public colour and size, but the dash
                 ' style is always DashDotDot, whatever cropDashStyle holds.
                 cropPen = New Pen(cropPenColor, cropPenSize)

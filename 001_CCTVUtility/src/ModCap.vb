@@ -15,9 +15,9 @@ Module ModCap
     Public Sub ConfParamCam()
         ' Capture is stopped before the compressor, frame size and frame rate are changed.
         CaptureInformation.CaptureInfo.Stop()
-        ' sVideo_Compressore is an index into the installed compressor list; an index past the end
-        ' throws.
-        CaptureInformation.CaptureInfo.VideoCompressor = Dispositivos.VideoCompressors(sVideo_Compressore)
+        ' sVideo_Compressore is the index in FrmCam_Proparty's list, whose item 0 is "Without
+        ' Compressor": item n is compressor n - 1, and 0 or less means none.
+        CaptureInformation.CaptureInfo.VideoCompressor = If(sVideo_Compressore > 0, Dispositivos.VideoCompressors(sVideo_Compressore - 1), Nothing)
 
 
 
