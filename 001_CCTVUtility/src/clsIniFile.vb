@@ -97,7 +97,7 @@ Public Class clsIniFile
 
             Dim XDoc As New XmlDocument
             'create an XML document object 
-            XDoc.Load(sIniPath)
+            XDoc.LoadXml(System.IO.File.ReadAllText(sIniPath))
             Dim SystemFileNodesList As XmlNodeList
             SystemFileNodesList = XDoc.SelectNodes("/System")
             Dim EnvNode As XmlNode

@@ -1,0 +1,1 @@
+-- Main_CCD_Db (MainDB): Check_DataBase_Connection checks only that it exists; no table of it is used.
