@@ -77,6 +77,7 @@ Public Module ModCCTV
                oClsAppSetting = Nothing
                If sDVR_IP = "" Or Val(sDVR_Port) = 0 Or sDVR_User_Name = "" Or sDVR_Pass = "" Then
                   sMsg = "CCTV DVR Parameter Field Should Not Blank Allow."
+                  Return sMsg
                End If
                Dim device_info_V30 As New clsCCTV.NET_DVR_DEVICEINFO_V30()
 
@@ -84,7 +85,7 @@ Public Module ModCCTV
                ' before any other SDK call.
                m_lUserID = clsCCTV.NET_DVR_Login_V30(sDVR_IP, sDVR_Port, sDVR_User_Name, sDVR_Pass, device_info_V30)
                m_lUserID_2 = m_lUserID
-               m_lUserID_4 = m_lUserID
+               m_lUserID_3 = m_lUserID
                m_lUserID_4 = m_lUserID
                If m_lUserID = -1 Then
                   sMsg = "MSG:- CCTV DVR Login Error!" & vbCrLf & " Error Description - " & get_DVR_Error_Description(CShort(clsCCTV.NET_DVR_GetLastError()))

@@ -28,7 +28,7 @@ Public Class clsCCTV
 
     '注册
     <DllImport("HCNetSDK.dll", CharSet:=CharSet.Ansi)> _
-    Public Shared Function NET_DVR_Login_V30(ByVal sDVRIP As String, ByVal wDVRPort As Integer, ByVal sUserName As String, ByVal sPassword As String, ByRef lpDeviceInfo As NET_DVR_DEVICEINFO_V30) As Boolean
+    Public Shared Function NET_DVR_Login_V30(ByVal sDVRIP As String, ByVal wDVRPort As Integer, ByVal sUserName As String, ByVal sPassword As String, ByRef lpDeviceInfo As NET_DVR_DEVICEINFO_V30) As Integer
     End Function
 
     '获取错误码
