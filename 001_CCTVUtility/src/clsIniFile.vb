@@ -97,7 +97,7 @@ Public Class clsIniFile
 
             Dim XDoc As New XmlDocument
             'create an XML document object 
-            XDoc.LoadXml(System.IO.File.ReadAllText(sIniPath))
+            XDoc.Load(sIniPath)
             Dim SystemFileNodesList As XmlNodeList
             SystemFileNodesList = XDoc.SelectNodes("/System")
             Dim EnvNode As XmlNode
