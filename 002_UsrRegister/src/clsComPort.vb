@@ -126,7 +126,11 @@ Public Class clsComPort
             Dim intStart As Integer
             iTmp2 = "" : iTmp = "" : iTmp1 = ""
             Try
-                If com1.ReceivedBytesThreshold > 0 Then
+                ' Under Mono the ReceivedBytesThreshold getter (never changed here from its 1)
+                ' throws, and ReadExisting waits for data when none is buffered, so an empty
+                ' buffer gives "" without a read.
+                ReturnStr = ""
+                If com1.BytesToRead > 0 Then
                     ' ReadExisting takes everything buffered so far. The discard then drops bytes
                     ' that arrived after it, so each tick starts from fresh data.
                     ReturnStr = com1.ReadExisting() ''Data Come From Weighbridge
