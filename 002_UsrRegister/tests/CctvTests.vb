@@ -24,7 +24,9 @@ Public Class CctvTests
         For i As Integer = 1 To 4
             Setting("IPCamera_IP" & i, "127.0.0.1") : Setting("IPCamera_Port" & i, sPort)
         Next
+        ' The weighbridge program makes this folder; the library only writes into it.
         sCCTV_Folder_Path_Temp = CurDir() & "\CCTV Temp Image\"
+        Directory.CreateDirectory(sCCTV_Folder_Path_Temp)
         m_bInitSDK = False
         m_lUserID = -1 : m_lUserID_2 = -1 : m_lUserID_3 = -1 : m_lUserID_4 = -1
         m_lRealHandle_1 = -1 : m_lRealHandle_2 = -1 : m_lRealHandle_3 = -1 : m_lRealHandle_4 = -1
