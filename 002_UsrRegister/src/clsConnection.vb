@@ -5,7 +5,7 @@ Imports System.Windows.Forms
 
 Public Class clsConnection
     '============ For SQL ==============
-    Shared Access_ConTest As OleDbConnection
+    Shared Access_ConTest As OleDbConnection = If(pDataBase_Type = DataBase_Type.Access, New OleDbConnection, Nothing)
     Shared Access_Con As OleDbConnection = If(pDataBase_Type = DataBase_Type.Access, New OleDbConnection, Nothing)
     Shared Con As New SqlConnection
     Shared ConTest As SqlConnection
