@@ -1,4 +1,4 @@
-Module ModVariable
+Public Module ModVariable
     Public sIniPath As String = Application.StartupPath & "\IniAsset.xml"
     Public Enum USerType
         Administratore
