@@ -199,13 +199,32 @@ Public Class CctvTests
         Assert.True(Capture())
         Assert.Null(oPics(0).Image)
         Assert.NotNull(oPics(1).Image)
+
+        ' IP cameras' pictures come through the player, which has none for a stopped preview.
+        iCCTV_Connectivity_Type = CCTV_Connectivity_Type.IP_Camera
+        Login_DVR_IP()
+        Preview()
+        Array.ForEach(oPics, Sub(p) p.Image = Nothing)
+        clsCCTV.Stop_Preview(oPics(0), m_lRealHandle_1)
+        Assert.True(clsCCTV.Capture_Cam_IP(oPics(0), oPics(1), oPics(2), oPics(3)))
+        Assert.Null(oPics(0).Image)
+        Assert.False(File.Exists(sCCTV_Folder_Path_Temp & "t1.jpg"))
+        Assert.True(Capture())
+        Assert.Null(oPics(0).Image)
+        Assert.Equal(ImageFormat.Bmp, SavedFormat("tmp2.jpg"))
     End Sub
 
     <Fact>
     Public Sub CamDllDisposeReleasesTheSdk()
-        Login_DVR()
+        iCCTV_Connectivity_Type = CCTV_Connectivity_Type.IP_Camera
+        Login_DVR_IP()
         Preview()
         CAM_DLL_Dispose()
+        ' The player has no picture of a released preview: no IP camera capture writes a file.
+        Assert.True(Capture() And clsCCTV.Capture_Cam_IP(oPics(0), oPics(1), oPics(2), oPics(3)))
+        Assert.Empty(Directory.GetFiles(sCCTV_Folder_Path_Temp, "t*.jpg"))
+        Assert.True(oPics.All(Function(p) p.Image Is Nothing))
+
         oStatus.Items("MSG").Text = ""
         Preview()
         Assert.Equal("MSG:- CCTV Camera-4 Preview Error." & vbCrLf & " Error Description - " & get_DVR_Error_Description(3), oStatus.Items("MSG").Text)

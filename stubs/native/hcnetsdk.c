@@ -4,8 +4,9 @@
  * given and reaches only this machine (127.0.0.0/8), where a listener stands for the device; any
  * other address, or no listener, fails with error 7 and nothing is sent. Each login holds its
  * connection under its own user ID, each preview gets a handle, and a capture writes the stand-in
- * picture (picture.h) at the path exactly as given. Errors use the SDK's numbers, read through
- * NET_DVR_GetLastError. */
+ * picture (picture.h) at the path exactly as given; the player stand-in (playctrl.c) asks
+ * HCNetSDK_Preview_Live whether its port is such a preview. Errors use the SDK's numbers, read
+ * through NET_DVR_GetLastError. */
 #include <stdio.h>
 #include <unistd.h>
 #include <arpa/inet.h>
@@ -43,6 +44,9 @@ static int play_user[MAX_PLAYS];     /* user ID + 1 of each preview handle; 0 wh
 static int fail(int err, int result) { last_error = err; return result; }
 static int user_ok(int id) { return id >= 0 && id < MAX_USERS && user_sock[id]; }
 static int play_ok(int h) { return h >= 0 && h < MAX_PLAYS && play_user[h]; }
+
+/* Not the SDK's: whether lRealHandle is a preview that neither StopRealPlay nor Cleanup has ended. */
+int HCNetSDK_Preview_Live(int lRealHandle) { return play_ok(lRealHandle); }
 
 int NET_DVR_Init(void) { inited = 1; last_error = 0; return 1; }
 int NET_DVR_GetLastError(void) { return last_error; }
