@@ -26,31 +26,35 @@ Public Class Cls_Mail_Scheduler
         Dim Result As Boolean = False
         Try
             Dim NetAttachmentSeletedcls As Attachment
-            ' An empty or Nothing sender or recipient throws here and ends in the False path.
-            Dim objMial As New MailMessage(From_Mail_Add, To_Mail_Add)
-            objMial.Subject = Mail_Subject
-            objMial.Body = Mail_Body_Text
-            objMial.Priority = MailPriority.High
-            ' The body is sent as HTML, so Mail_Body_Text is read as markup.
-            objMial.IsBodyHtml = True
-            ' A Nothing list means no attachments. Paths that don't exist are skipped without
-            ' notice, so the mail still goes out.
-            If Not Attechment_File_List Is Nothing Then
-                For Each sFilename As String In Attechment_File_List
-                    If System.IO.File.Exists(sFilename) = True Then
-                        NetAttachmentSeletedcls = New Net.Mail.Attachment(sFilename)
-                        objMial.Attachments.Add(NetAttachmentSeletedcls)
-                    End If
-                Next
-            End If
-            Dim STPClient As New SmtpClient
-            STPClient.Host = Server_Host_Name
-            STPClient.Credentials = New NetworkCredential(Sender_Mail_Id, Sender_Mail_Pass)
-            STPClient.UseDefaultCredentials = False
-            ' Port and SSL are fixed here and not taken from any property.
-            STPClient.Port = 25
-            STPClient.EnableSsl = False
-            STPClient.Send(objMial)
+            ' An empty or Nothing sender or recipient throws here and ends in the False path. The
+            ' message, and with it the attached files, is released whether it is sent or not.
+            Using objMial As New MailMessage(From_Mail_Add, To_Mail_Add)
+                objMial.Subject = Mail_Subject
+                objMial.Body = Mail_Body_Text
+                objMial.Priority = MailPriority.High
+                ' The body is sent as HTML, so Mail_Body_Text is read as markup.
+                objMial.IsBodyHtml = True
+                ' A Nothing list means no attachments. Paths that don't exist are skipped without
+                ' notice, so the mail still goes out.
+                If Not Attechment_File_List Is Nothing Then
+                    For Each sFilename As String In Attechment_File_List
+                        If System.IO.File.Exists(sFilename) = True Then
+                            NetAttachmentSeletedcls = New Net.Mail.Attachment(sFilename)
+                            objMial.Attachments.Add(NetAttachmentSeletedcls)
+                        End If
+                    Next
+                End If
+                Using STPClient As New SmtpClient
+                    STPClient.Host = Server_Host_Name
+                    STPClient.Credentials = New NetworkCredential(Sender_Mail_Id, Sender_Mail_Pass)
+                    STPClient.UseDefaultCredentials = False
+                    ' The port is fixed here and not taken from any property. A sender's account
+                    ' and password go only over an encrypted connection (STARTTLS).
+                    STPClient.Port = 25
+                    STPClient.EnableSsl = Sender_Mail_Id <> "" Or Sender_Mail_Pass <> ""
+                    STPClient.Send(objMial)
+                End Using
+            End Using
             Result = True
 
         Catch ex As Exception

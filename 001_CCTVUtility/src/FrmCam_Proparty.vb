@@ -37,7 +37,9 @@ Public Class FrmCam_Proparty
     End Sub
 
     Private Sub lboxDriver_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lboxDriver.MouseDown
-        ' List positions match PropertyPages because Ini_Combo adds the pages in that order.
+        ' List positions match PropertyPages because Ini_Combo adds the pages in that order. A
+        ' press where no entry is selected shows nothing.
+        If lboxDriver.SelectedIndex < 0 Then Exit Sub
         CaptureInformation.CaptureInfo.PropertyPages.Item(lboxDriver.SelectedIndex).Show(Form.ActiveForm)
 
     End Sub

@@ -44,7 +44,9 @@ Public Class FrmVideo
         Try
             CaptureInformation.CaptureInfo.CaptureFrame()
         Catch ex As Exception
-
+            ModErrorHand.ErrorLogWrite(System.Reflection.MethodBase.GetCurrentMethod().Name, _
+                                  System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), _
+                                   ex.Message, ex.Source, BtMsgType.BtError, True)
         End Try
     End Sub
     Private Sub cmdStart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnStart.Click
@@ -197,7 +199,9 @@ Public Class FrmVideo
                 PicPhoto.Refresh()
                 cropWidth = e.X - cropX
                 cropHeight = e.Y - cropY
-                PicPhoto.CreateGraphics.DrawRectangle(cropPen, cropX, cropY, cropWidth, cropHeight)
+                Using grPhoto As Graphics = PicPhoto.CreateGraphics
+                    grPhoto.DrawRectangle(cropPen, cropX, cropY, cropWidth, cropHeight)
+                End Using
             End If
 
         Catch ex As Exception
@@ -209,9 +213,9 @@ Public Class FrmVideo
         Try
             Me.Cursor = Cursors.Default
             Try
-                ' A plain click, or a drag to the left, leaves the width below 1, and the image is
-                ' left as it is.
-                If cropWidth < 1 Then
+                ' A plain click, or a drag to the left or upward, leaves the width or height below
+                ' 1, and the image is left as it is.
+                If cropWidth < 1 Or cropHeight < 1 Then
                     Return 'end if the user did not select an area
                 End If
                 Dim CropRect As New Rectangle(cropX, cropY, cropWidth, cropHeight)
@@ -227,12 +231,16 @@ Public Class FrmVideo
                 grCraph.PixelOffsetMode = PixelOffsetMode.HighQuality
                 grCraph.CompositingQuality = CompositingQuality.HighQuality
                 grCraph.DrawImage(originalimage, 0, 0, CropRect, GraphicsUnit.Pixel)
+                grCraph.Dispose()
+                originalimage.Dispose()
                 ' The crop replaces the shown image, so Save writes the crop, and a second drag
                 ' crops the cropped image again.
                 PicPhoto.Image = cropBitmap
                 PicPhoto.Refresh()
             Catch ex As Exception
-
+                ModErrorHand.ErrorLogWrite(System.Reflection.MethodBase.GetCurrentMethod().Name, _
+                                      System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), _
+                                       ex.Message, ex.Source, BtMsgType.BtError, True)
             End Try
         Catch ex As Exception
 
@@ -271,23 +279,24 @@ Public Class FrmVideo
             sFile_Path = sFolder_Path_Temp & sFileName
 
 
-            ' The name only changes once a minute, so a second save in the same minute replaces
-            ' the first file.
-            If System.IO.File.Exists(sFile_Path) Then System.IO.File.Delete(sFile_Path)
-
             Dim img As Image = PicPhoto.Image
             If img Is Nothing Then
                 MsgBox(" Please Select Image")
                 Exit Sub
             End If
-            img.Save(sFile_Path, ImageFormat.Bmp)
+            ' The name only changes once a minute, so a second save in the same minute replaces
+            ' the first file.
+            If System.IO.File.Exists(sFile_Path) Then System.IO.File.Delete(sFile_Path)
+            img.Save(sFile_Path, ImageFormat.Png)
             MsgBox(" Image Save : " & sFileName)
             ' After a save the photo is cleared and the form is minimized.
             PicPhoto.Image = Nothing
             Me.WindowState = FormWindowState.Minimized
 
         Catch ex As Exception
-
+            ModErrorHand.ErrorLogWrite(System.Reflection.MethodBase.GetCurrentMethod().Name, _
+                                 System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), _
+                                  ex.Message, ex.Source, BtMsgType.BtError, True)
         End Try
     End Sub
 #End Region

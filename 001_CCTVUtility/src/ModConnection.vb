@@ -193,6 +193,7 @@ Module ModConnection
             bTran = Nothing
             If Con.State = ConnectionState.Open Then Con.Close()
         End Try
+        Return iResult
     End Function
 
     Public Function CheckConnection(ByVal sConStr As String) As Boolean
@@ -232,7 +233,7 @@ Module ModConnection
             Cmd.CommandType = CommandType.Text
             Con.Open()
 
-            Reader = Cmd.ExecuteReader()
+            Reader = Cmd.ExecuteReader(CommandBehavior.CloseConnection)
             Return Reader
 
         Catch ex As Exception
@@ -301,12 +302,12 @@ Module ModConnection
 
             Cmd.ExecuteNonQuery()
             Cmd.Connection = Nothing
+            GetKey = Cmd.Parameters("@Val").Value
         Catch exp As Exception
             Call ErrorLogWrite(System.Reflection.MethodBase.GetCurrentMethod().Name, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), exp.Message, exp.Source, BtMsgType.BtError, True)
         Finally
             If Con.State = ConnectionState.Open Then Con.Close()
         End Try
-        Return Cmd.Parameters("@Val").Value
     End Function
 
 
@@ -340,7 +341,7 @@ Module ModConnection
             TmpDs = New DataSet
             TmpDs = FillDataTable(sQueryString, "tbl", TmpDs, ConType)
             If TmpDs.Tables(0).Rows.Count > 0 Then
-                iDefault = IIf(IsDBNull(TmpDs.Tables(0).Rows(0).Item(0).ToString), 0, TmpDs.Tables(0).Rows(0).Item(0).ToString)
+                iDefault = IIf(IsDBNull(TmpDs.Tables(0).Rows(0).Item(0)), iDefault, TmpDs.Tables(0).Rows(0).Item(0).ToString)
             End If
             TmpDs = Nothing
         Catch ex As Exception
@@ -402,7 +403,7 @@ Module ModConnection
             Call ErrorLogWrite(System.Reflection.MethodBase.GetCurrentMethod().Name, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex.Message, sStr, BtMsgType.BtError, True)
             Reader = Nothing
         Finally
-
+            If Con.State = ConnectionState.Open Then Con.Close()
         End Try
     End Function
 
@@ -471,17 +472,17 @@ Module ModConnection
         Dim iResult As Integer
         Try
             Dim iTmpStr As String = String.Empty
-            iTmpStr = " Select count(*) From tblCompanySetting Where SettingName ='" & Replace(iSetting_Name, "'", "''") & "' "
+            iTmpStr = " Select count(*) From tblCompanySetting Where SettingName ='" & Replace(iSetting_Name, "'", "''") & "' And CoCode = " & CoCode
             iResult = RecordExist(iTmpStr, 3)
             If iResult > 0 Then
                 ' update part
                 sSQL = " Update tblCompanySetting Set SettingValue ='" & Replace(iSetting_Value, "'", "''") & "'  Where SettingName ='" & Replace(iSetting_Name, "'", "''") & "' And CoCode = " & CoCode
-                Call ExicuteNoneQuery(sSQL, 3)
+                Save_Setting_Value = ExicuteNoneQuery(sSQL, 3)
             Else
                 ' insert part
                 sSQL = " Insert Into tblCompanySetting ( SettingName, SettingValue, SettingType, CoCode, YearID, UserID, EntryDate) " & _
                         "Values ('" & Replace(iSetting_Name, "'", "''") & "', '" & Replace(iSetting_Value, "'", "''") & "', 0, " & CoCode & ", " & YearID & ", 1,'" & Format(Now.Date, DateFormatStore) & "' ) "
-                Call ExicuteNoneQuery(sSQL, 3)
+                Save_Setting_Value = ExicuteNoneQuery(sSQL, 3)
             End If
         Catch exp As Exception
         End Try

@@ -26,7 +26,7 @@ Module ModErrorHand
                 sw.WriteLine(" Procedure Name : {0} ", sCallingProcedureName)
                 sw.WriteLine(" Msg : {0} ", sCustomMsg)
                 sw.WriteLine(" Error Source/String : {0} ", sErrorSorce)
-                sw.WriteLine(" Error No : {0} ", Err.Erl)
+                sw.WriteLine(" Error No : {0} ", Err.Number)
                 sw.WriteLine(vbCrLf & "--------------END---------------")
                 sw.Flush()
                 sw.Close()
@@ -103,7 +103,7 @@ Module ModErrorHand
         ElseIf Typ = BtMsgType.BtQuestion Then
             MsgBox(Str, MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Select")
         ElseIf Typ = BtMsgType.BtAbortRetry Then
-            MsgBox(Str, MsgBoxStyle.Question + MsgBoxStyle.Critical + MsgBoxStyle.AbortRetryIgnore, "Select")
+            MsgBox(Str, MsgBoxStyle.Critical + MsgBoxStyle.AbortRetryIgnore, "Select")
         End If
     End Sub
 End Module

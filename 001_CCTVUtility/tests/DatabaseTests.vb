@@ -77,7 +77,25 @@ Public Class DatabaseTests
             Assert.Equal(1, oRows.Count)
             Assert.Equal("/tmp/b", oRows(0)(0))
             Assert.Equal(Now.Date, oRows(0)(1))
+            ' Another company's setting of the same name is its own.
+            Db("Insert Into tblCompanySetting (SettingName, SettingValue, SettingType, CoCode, YearID, UserID, EntryDate) Values (@p0, @p1, 0, @p2, 1, 1, @p3)",
+               "Test_Sender_Name", "Other", CoCode + 1, Now.Date)
+            Save_Setting_Value("Test_Sender_Name", "Weighbridge")
+            Assert.Equal("Weighbridge", Db("Select SettingValue From tblCompanySetting Where SettingName = @p0 And CoCode = @p1", "Test_Sender_Name", CoCode).Rows(0)(0))
+            Assert.Equal("Other", Db("Select SettingValue From tblCompanySetting Where SettingName = @p0 And CoCode = @p1", "Test_Sender_Name", CoCode + 1).Rows(0)(0))
             Assert.Empty(oAns.Seen)
+        End Using
+    End Sub
+
+    ''' <summary>A key that can't be had from the server is shown, and the key is 0.</summary>
+    <Fact>
+    Public Sub UnreachableServerGivesKeyZero()
+        Using oAns As New DialogAnswerer
+            Assert.True(Check_DataBase_Connection())
+            ' No server listens on port 1.
+            ConStrComp = "SERVER=127.0.0.1,1;UID=sa;PWD=sa;DATABASE=CCD_DB;Connect Timeout=1"
+            Assert.Equal(0L, GetKey("GetKey"))
+            Assert.True(oAns.Showed("GetKey"))
         End Using
     End Sub
 End Class

@@ -13,10 +13,10 @@ Public Class MailLogTests
         ModVariable.sError_Log_Path = Environment.CurrentDirectory
     End Sub
 
+    ''' <summary>A mail without the sender's account: Exim here has no AUTH and no TLS.</summary>
     Private Shared Function NewMail(ByVal sSubject As String, ByVal sHost As String) As Cls_Mail_Scheduler
         Return New Cls_Mail_Scheduler With {.From_Mail_Add = "cctv@example.com", .To_Mail_Add = "root@localhost",
-            .Mail_Subject = sSubject, .Mail_Body_Text = "<b>Photo of vehicle</b>", .Server_Host_Name = sHost,
-            .Sender_Mail_Id = "cctv@example.com", .Sender_Mail_Pass = "secret"}
+            .Mail_Subject = sSubject, .Mail_Body_Text = "<b>Photo of vehicle</b>", .Server_Host_Name = sHost}
     End Function
 
     ''' <summary>The delivered message that carries this subject (waits for delivery).</summary>
@@ -89,6 +89,49 @@ Public Class MailLogTests
         Dim sLog As String = File.ReadAllText(LogPath())
         Dim sEntry As String = sLog.Substring(sLog.LastIndexOf(" Mail Log Entry : "))
         Assert.Contains(" Error : Send Mail Error: ", sEntry)
+    End Sub
+
+    ''' <summary>
+    ''' The sender's account and password go only over an encrypted connection: a server on
+    ''' 127.0.0.3:25 that offers AUTH but can't start TLS gets no AUTH, and the mail fails.
+    ''' </summary>
+    <Fact>
+    Public Sub CredentialsAreNotSentInTheClear()
+        Dim oServer As New Net.Sockets.TcpListener(Net.IPAddress.Parse("127.0.0.3"), 25)
+        oServer.Start()
+        Dim oHeard As New List(Of String)
+        Dim oTalk As Task = Task.Run(Sub()
+                                         Using oClient = oServer.AcceptTcpClient(), oIn As New StreamReader(oClient.GetStream()),
+                                               oOut As New StreamWriter(oClient.GetStream()) With {.AutoFlush = True}
+                                             oOut.Write("220 test" & vbCrLf)
+                                             Dim sLine As String = oIn.ReadLine()
+                                             Do Until sLine Is Nothing
+                                                 oHeard.Add(sLine)
+                                                 If sLine.StartsWith("EHLO") Then
+                                                     oOut.Write("250-test" & vbCrLf & "250-STARTTLS" & vbCrLf & "250 AUTH PLAIN LOGIN" & vbCrLf)
+                                                 ElseIf sLine = "STARTTLS" Then
+                                                     oOut.Write("454 TLS not available" & vbCrLf)
+                                                 Else
+                                                     oOut.Write("535 no" & vbCrLf)
+                                                 End If
+                                                 sLine = oIn.ReadLine()
+                                             Loop
+                                         End Using
+                                     End Sub)
+        Dim oMail As Cls_Mail_Scheduler = NewMail("Capture", "127.0.0.3")
+        oMail.Sender_Mail_Id = "cctv@example.com"
+        oMail.Sender_Mail_Pass = "secret"
+        Try
+            Using oAns As New DialogAnswerer()
+                Assert.False(oMail.Send_Mail())
+                Assert.True(oAns.Showed("Send Mail Error: "))
+            End Using
+            Assert.True(oTalk.Wait(5000))
+            Assert.Contains("STARTTLS", oHeard)
+            Assert.DoesNotContain(oHeard, Function(s) s.StartsWith("AUTH"))
+        Finally
+            oServer.Stop()
+        End Try
     End Sub
 
     <Fact>

@@ -125,21 +125,27 @@ Public Class VideoTests
         End Using
     End Sub
 
-    ''' <summary>A drag to the left, and a plain click after a crop, leave the photo as it is.</summary>
+    ''' <summary>A drag to the left or upward, and a plain click after a crop, leave the photo as it
+    ''' is and show nothing.</summary>
     <Fact>
-    Public Sub CropNeedsADragToTheRight()
-        Using oVideo As FrmVideo = StartVideo()
+    Public Sub CropNeedsADragToTheRightAndDown()
+        Using oVideo As FrmVideo = StartVideo(), oAns As New DialogAnswerer
             Dim oPhoto As Image = oVideo.PicPhoto.Image
             Drag(oVideo.PicPhoto, 200, 100, 100, 150)
+            Assert.Same(oPhoto, oVideo.PicPhoto.Image)
+            Drag(oVideo.PicPhoto, 100, 150, 200, 100)
             Assert.Same(oPhoto, oVideo.PicPhoto.Image)
             Drag(oVideo.PicPhoto, 100, 100, 200, 150)
             oPhoto = oVideo.PicPhoto.Image
             Mouse(oVideo.PicPhoto, "OnMouseDown", MouseButtons.Left, 20, 20)
             Mouse(oVideo.PicPhoto, "OnMouseUp", MouseButtons.Left, 20, 20)
             Assert.Same(oPhoto, oVideo.PicPhoto.Image)
+            Assert.Empty(oAns.Seen)
         End Using
     End Sub
 
+    ''' <summary>The photo is saved as PNG; a second Save in the same minute, with the photo
+    ''' cleared, asks for one and keeps the saved file.</summary>
     <Fact>
     Public Sub SaveWritesThePhotoToTheTempFolder()
         Using oVideo As FrmVideo = StartVideo(), oAns As New DialogAnswerer
@@ -147,8 +153,12 @@ Public Class VideoTests
             Dim sFile As String = oAns.Seen.Single().Replace(" Image Save : ", "")
             Using oSaved As Image = Image.FromFile(sTemp_Folder & sFile)
                 Assert.Equal(New Size(640, 480), oSaved.Size)
+                Assert.Equal(Imaging.ImageFormat.Png, oSaved.RawFormat)
             End Using
             Assert.Null(oVideo.PicPhoto.Image)
+            oVideo.btnSave.PerformClick()
+            Assert.Equal(" Please Select Image", oAns.Seen.Last())
+            Assert.True(File.Exists(sTemp_Folder & sFile))
         End Using
     End Sub
 
@@ -236,6 +246,18 @@ Public Class VideoTests
             Assert.Equal(New Size(320, 240), oVideo.PicPhoto.Image.Size)
             Assert.Equal(15.0, CaptureInformation.CaptureInfo.FrameRate)
             Assert.Same(Dispositivos.VideoCompressors.Last(), CaptureInformation.CaptureInfo.VideoCompressor)
+        End Using
+    End Sub
+
+    ''' <summary>A press on the driver list where no entry is selected shows no page.</summary>
+    <Fact>
+    Public Sub DriverListPressWithoutSelectionShowsNothing()
+        sHardware_Index = 0 : sCam_Deriver = -1 : sVideo_Compressore = -1
+        Using oProp As New FrmCam_Proparty, oAns As New DialogAnswerer
+            oProp.Show()
+            GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oProp.lboxDriver, {New MouseEventArgs(MouseButtons.Left, 1, 5, 60, 0)})
+            Assert.Equal(-1, oProp.lboxDriver.SelectedIndex)
+            Assert.Empty(oAns.Seen)
         End Using
     End Sub
 

@@ -50,8 +50,9 @@ Public Module ModCCTV
 
    ''' <summary>
    ''' Returns a status message for a single login to the device. Any exception ends the function
-   ''' and returns the message built so far. For example, Short.Parse fails on a blank, non-numeric
-   ''' or over-32767 DVR_Port, and the function then returns "".
+   ''' and returns the message built so far with the exception's message. For example, Short.Parse
+   ''' fails on a blank, non-numeric or over-32767 DVR_Port, and the function then returns its
+   ''' message.
    ''' </summary>
    Public Function Login_DVR() As String
       Dim sMsg As String = ""
@@ -101,6 +102,7 @@ Public Module ModCCTV
                End If
             End If
       Catch ex As Exception
+         sMsg = sMsg & ex.Message
       End Try
       Return sMsg
    End Function
@@ -262,7 +264,7 @@ Public Module ModCCTV
                sDVR_User_Name = oClsAppSetting.INIRead("", ModVariable.sSection_Name, "IPCamera_User1", "admin")
                sDVR_Pass = oClsAppSetting.INIRead("", ModVariable.sSection_Name, "IPCamera_Pass1", "12345")
                If sDVR_IP = "" Or Val(sDVR_Port) = 0 Or sDVR_User_Name = "" Or sDVR_Pass = "" Then
-                  sMsg = "CCTV DVR Parameter Field Should Not Blank Allow."
+                  sMsg = sMsg & "CCTV DVR Parameter Field Should Not Blank Allow."
                End If
 
                Dim device_info_V30 As New clsCCTV.NET_DVR_DEVICEINFO_V30()
@@ -284,7 +286,7 @@ Public Module ModCCTV
                sDVR_User_Name = oClsAppSetting.INIRead("", ModVariable.sSection_Name, "IPCamera_User2", "admin")
                sDVR_Pass = oClsAppSetting.INIRead("", ModVariable.sSection_Name, "IPCamera_Pass2", "12345")
                If sDVR_IP = "" Or Val(sDVR_Port) = 0 Or sDVR_User_Name = "" Or sDVR_Pass = "" Then
-                  sMsg = "CCTV DVR Parameter Field Should Not Blank Allow."
+                  sMsg = sMsg & "CCTV DVR Parameter Field Should Not Blank Allow."
                End If
 
                Dim device_info_V30 As New clsCCTV.NET_DVR_DEVICEINFO_V30()
@@ -313,7 +315,7 @@ Public Module ModCCTV
                sDVR_User_Name = oClsAppSetting.INIRead("", ModVariable.sSection_Name, "IPCamera_User3", "admin")
                sDVR_Pass = oClsAppSetting.INIRead("", ModVariable.sSection_Name, "IPCamera_Pass3", "12345")
                If sDVR_IP = "" Or Val(sDVR_Port) = 0 Or sDVR_User_Name = "" Or sDVR_Pass = "" Then
-                  sMsg = "CCTV DVR Parameter Field Should Not Blank Allow."
+                  sMsg = sMsg & "CCTV DVR Parameter Field Should Not Blank Allow."
                End If
 
                Dim device_info_V30 As New clsCCTV.NET_DVR_DEVICEINFO_V30()
@@ -334,12 +336,12 @@ Public Module ModCCTV
                End If
             End If
             If bln_Active_Four_Camera = True Then
-               sDVR_IP = oClsAppSetting.INIRead("", ModVariable.sSection_Name, "IPCamera_IP4", "192.168.1.203")
+               sDVR_IP = oClsAppSetting.INIRead("", ModVariable.sSection_Name, "IPCamera_IP4", "192.168.1.204")
                sDVR_Port = Short.Parse(oClsAppSetting.INIRead("", ModVariable.sSection_Name, "IPCamera_Port4", "8000"))
                sDVR_User_Name = oClsAppSetting.INIRead("", ModVariable.sSection_Name, "IPCamera_User4", "admin")
                sDVR_Pass = oClsAppSetting.INIRead("", ModVariable.sSection_Name, "IPCamera_Pass4", "12345")
                If sDVR_IP = "" Or Val(sDVR_Port) = 0 Or sDVR_User_Name = "" Or sDVR_Pass = "" Then
-                  sMsg = "CCTV DVR Parameter Field Should Not Blank Allow."
+                  sMsg = sMsg & "CCTV DVR Parameter Field Should Not Blank Allow."
                End If
 
                Dim device_info_V30 As New clsCCTV.NET_DVR_DEVICEINFO_V30()
@@ -362,6 +364,7 @@ Public Module ModCCTV
             oClsAppSetting = Nothing
          End If
       Catch ex As Exception
+         sMsg = sMsg & ex.Message
       End Try
       Return sMsg
    End Function

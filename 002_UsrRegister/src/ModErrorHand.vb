@@ -23,12 +23,15 @@ Public Module ModErrorHand
             ' CreateNew fails if the file appeared after the existence check, and the Catch then
             ' handles the exception.
             fsFs = New FileStream(sLogEvent, FileMode.CreateNew)
-            bwBin = New BinaryWriter(fsFs)
-            ' BinaryWriter.Write(String) writes a length prefix before the text. The 17-character
-            ' header therefore starts with a single byte holding 17.
-            bwBin.Write(" Log File Create ")
-            bwBin.Close()
-            fsFs.Close()
+            ' The file is closed even when the header can't be written.
+            Using fsFs
+                bwBin = New BinaryWriter(fsFs)
+                ' BinaryWriter.Write(String) writes a length prefix before the text. The 17-character
+                ' header therefore starts with a single byte holding 17.
+                bwBin.Write(" Log File Create ")
+                bwBin.Close()
+                fsFs.Close()
+            End Using
         End If
 
             ' AppendText adds after the header and creates the file if it is missing.
@@ -40,12 +43,12 @@ Public Module ModErrorHand
                 swSWrite.WriteLine(" Msg : {0} ", sCustomMsg)
                 swSWrite.WriteLine(" Error Source/String : {0} ", sErrorSorce)
                 swSWrite.WriteLine(" From : {0} ", "USER DLL")
-                ' Err.Erl is 0 unless the failing code used numbered lines.
-                swSWrite.WriteLine(" Error No : {0} ", Err.Erl)
+                swSWrite.WriteLine(" Error No : {0} ", Err.Number)
                 swSWrite.WriteLine(vbCrLf & "--------------END---------------")
                 swSWrite.Flush()
                 swSWrite.Close()
             End Using
+            ErrorLogWrite = True
 
         If RaiseError = True Then
             ' For the Question and AbortRetry styles, the button the user chooses is not returned
@@ -54,7 +57,8 @@ Public Module ModErrorHand
         End If
 
         Catch ex As Exception
-            ErrorLogWrite(System.Reflection.MethodBase.GetCurrentMethod().Name, System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex.Message, ex.Source, BtMsgType.BtError, True)
+            ' A log that can't be written is shown, not logged again.
+            If RaiseError = True Then GiveMsg(ex.Message, BtMsgType.BtError)
         End Try
 
     End Function
@@ -74,7 +78,7 @@ Public Module ModErrorHand
             MsgBox(Str, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "Select")
 
         ElseIf Typ = BtMsgType.BtAbortRetry Then
-            MsgBox(Str, MsgBoxStyle.Question Or MsgBoxStyle.Critical Or MsgBoxStyle.AbortRetryIgnore, "Select")
+            MsgBox(Str, MsgBoxStyle.Critical Or MsgBoxStyle.AbortRetryIgnore, "Select")
 
         End If
 

@@ -46,7 +46,7 @@ Public Class clsCCTV
     End Function
 
     <DllImport("HCNetSDK.dll", CharSet:=CharSet.Ansi)> _
-    Public Shared Function NET_DVR_Logout(ByVal lUserID As Long) As Boolean
+    Public Shared Function NET_DVR_Logout(ByVal lUserID As Integer) As Boolean
     End Function
 
     <DllImport("HCNetSDK.dll", CharSet:=CharSet.Ansi)> _
@@ -58,12 +58,15 @@ Public Class clsCCTV
     End Function
 
     ''' <summary>
-    ''' nPort is a Short, but callers pass Integer realplay handles; with Option Strict Off the
-    ''' value is narrowed at run time, and anything outside -32768 to 32767 raises
-    ''' OverflowException.
+    ''' nPort is the player port of a preview, which NET_DVR_GetRealPlayerIndex gives for its
+    ''' realplay handle.
     ''' </summary>
     <DllImport("PlayCtrl.dll", CharSet:=CharSet.Ansi)> _
-    Public Shared Function PlayM4_GetJPEG(ByVal nPort As Short, ByVal pJpeg As IntPtr, ByVal nBufSize As UInt32, ByRef pJpegSize As UInt32) As Boolean
+    Public Shared Function PlayM4_GetJPEG(ByVal nPort As Integer, ByVal pJpeg As IntPtr, ByVal nBufSize As UInt32, ByRef pJpegSize As UInt32) As Boolean
+    End Function
+
+    <DllImport("HCNetSDK.dll", CharSet:=CharSet.Ansi)> _
+    Public Shared Function NET_DVR_GetRealPlayerIndex(ByVal lRealHandle As Integer) As Integer
     End Function
 
     <DllImport("HCNetSDK.dll", CharSet:=CharSet.Ansi)> _
@@ -75,7 +78,7 @@ Public Class clsCCTV
     End Function
 
     <DllImport("HCNetSDK.dll", CharSet:=CharSet.Ansi)> _
-    Public Shared Function NET_DVR_CaptureJPEGPicture(ByVal lUserID As Integer, ByVal lChannel As Integer, ByVal lpJpegPara As LPNET_DVR_JPEGPARA, ByVal sFile_Path As String) As Boolean
+    Public Shared Function NET_DVR_CaptureJPEGPicture(ByVal lUserID As Integer, ByVal lChannel As Integer, ByRef lpJpegPara As LPNET_DVR_JPEGPARA, ByVal sFile_Path As String) As Boolean
     End Function
 
     ''' <summary>
@@ -141,8 +144,8 @@ Public Class clsCCTV
     End Structure
     <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Ansi)> _
     Public Structure LPNET_DVR_JPEGPARA
-        Public wPicSize As Integer
-        Public wPicQuality As Integer
+        Public wPicSize As UShort
+        Public wPicQuality As UShort
     End Structure
 
     Public Shared Function Stop_Preview(ByVal iPic As PictureBox, ByVal im_lRealHandle As Integer) As Boolean
@@ -150,7 +153,7 @@ Public Class clsCCTV
             ' A negative handle means no preview is running, so nothing is stopped.
             If im_lRealHandle < 0 Then Exit Function
 
-            NET_DVR_StopRealPlay(im_lRealHandle)
+            Stop_Preview = NET_DVR_StopRealPlay(im_lRealHandle)
 
             ' Repaints the box once the SDK no longer draws into its window handle.
             iPic.Refresh()
@@ -214,7 +217,7 @@ Public Class clsCCTV
                     fs = New FileStream(sCCTV_Folder_Path_Temp & "t1.jpg", FileMode.Open, FileAccess.Read)
 
                     '显示图片
-                    Pic_Img1.Image = Image.FromStream(fs)
+                    Pic_Img1.Image = Image.FromStream(New MemoryStream(File.ReadAllBytes(sCCTV_Folder_Path_Temp & "t1.jpg")))
                     Dim bmp As Bitmap
                     bmp = New Bitmap(fs)
 
@@ -226,7 +229,7 @@ Public Class clsCCTV
                     Else
                         bmp.Save(sCCTV_Folder_Path_Temp & "tmp1.jpg")
                     End If
-                    bmp = Nothing
+                    bmp.Dispose()
                     fs.Close()
                 End If
                 If bln_Active_Second_Camera = True And System.IO.File.Exists(sCCTV_Folder_Path_Temp & "t2.jpg") Then
@@ -234,7 +237,7 @@ Public Class clsCCTV
                     fs = New FileStream(sCCTV_Folder_Path_Temp & "t2.jpg", FileMode.Open, FileAccess.Read)
 
                     '显示图片
-                    Pic_Img2.Image = Image.FromStream(fs)
+                    Pic_Img2.Image = Image.FromStream(New MemoryStream(File.ReadAllBytes(sCCTV_Folder_Path_Temp & "t2.jpg")))
                     Dim bmp As Bitmap
                     bmp = New Bitmap(fs)
 
@@ -243,7 +246,7 @@ Public Class clsCCTV
                     Else
                         bmp.Save(sCCTV_Folder_Path_Temp & "tmp2.jpg")
                     End If
-                    bmp = Nothing
+                    bmp.Dispose()
                     fs.Close()
                 End If
 
@@ -252,7 +255,7 @@ Public Class clsCCTV
                     fs = New FileStream(sCCTV_Folder_Path_Temp & "t3.jpg", FileMode.Open, FileAccess.Read)
 
                     '显示图片
-                    Pic_Img3.Image = Image.FromStream(fs)
+                    Pic_Img3.Image = Image.FromStream(New MemoryStream(File.ReadAllBytes(sCCTV_Folder_Path_Temp & "t3.jpg")))
                     Dim bmp As Bitmap
                     bmp = New Bitmap(fs)
 
@@ -261,7 +264,7 @@ Public Class clsCCTV
                     Else
                         bmp.Save(sCCTV_Folder_Path_Temp & "tmp3.jpg")
                     End If
-                    bmp = Nothing
+                    bmp.Dispose()
                     fs.Close()
                 End If
 
@@ -270,7 +273,7 @@ Public Class clsCCTV
                     fs = New FileStream(sCCTV_Folder_Path_Temp & "t4.jpg", FileMode.Open, FileAccess.Read)
 
                     '显示图片
-                    Pic_Img4.Image = Image.FromStream(fs)
+                    Pic_Img4.Image = Image.FromStream(New MemoryStream(File.ReadAllBytes(sCCTV_Folder_Path_Temp & "t4.jpg")))
                     Dim bmp As Bitmap
                     bmp = New Bitmap(fs)
 
@@ -279,7 +282,7 @@ Public Class clsCCTV
                     Else
                         bmp.Save(sCCTV_Folder_Path_Temp & "tmp4.jpg")
                     End If
-                    bmp = Nothing
+                    bmp.Dispose()
                     fs.Close()
                 End If
                 '模拟捕获图象
@@ -300,9 +303,8 @@ Public Class clsCCTV
 
                     ' allocCount gives the SDK the buffer size. On success, picSize holds the
                     ' actual JPEG length, which is what every later copy and write uses.
-                    If PlayM4_GetJPEG(m_lRealHandle_1, picPtr, allocCount, picSize) Then
+                    If PlayM4_GetJPEG(NET_DVR_GetRealPlayerIndex(m_lRealHandle_1), picPtr, allocCount, picSize) Then
                         Dim fs As FileStream
-                        fs = New FileStream(sCCTV_Folder_Path_Temp & "tmp1.jpg", FileMode.Create)
                         Dim pBuff() As Byte
                         ' VB array bounds are inclusive, so this holds picSize + 1 bytes. For
                         ' example, picSize 1000 gives 1001 elements, and only the first 1000 are
@@ -310,17 +312,19 @@ Public Class clsCCTV
                         pBuff = New [Byte](picSize) {}
 
                         Marshal.Copy(picPtr, pBuff, 0, CInt(picSize))
-                        fs.Write(pBuff, 0, CInt(picSize))
-
-                        Pic_Img1.Image = Image.FromStream(fs)
-
                         Marshal.FreeHGlobal(picPtr)
+                        fs = New FileStream(sCCTV_Folder_Path_Temp & "tmp1.jpg", FileMode.Create)
+                        fs.Write(pBuff, 0, CInt(picSize))
                         fs.Close()
+
+                        Pic_Img1.Image = Image.FromStream(New MemoryStream(pBuff, 0, CInt(picSize)))
 
                         fs = Nothing
                         pBuff = Nothing
 
                         picSize = 0
+                    Else
+                        Marshal.FreeHGlobal(picPtr)
                     End If
                 End If
 
@@ -331,24 +335,25 @@ Public Class clsCCTV
                     picPtr = Marshal.AllocHGlobal(CInt(allocCount))
                     picSize = 0
 
-                    If PlayM4_GetJPEG(m_lRealHandle_2, picPtr, allocCount, picSize) Then
+                    If PlayM4_GetJPEG(NET_DVR_GetRealPlayerIndex(m_lRealHandle_2), picPtr, allocCount, picSize) Then
                         Dim fs As FileStream
-                        fs = New FileStream(sCCTV_Folder_Path_Temp & "tmp2.jpg", FileMode.Create)
                         Dim pBuff() As Byte
                         pBuff = New [Byte](picSize) {}
 
                         Marshal.Copy(picPtr, pBuff, 0, CInt(picSize))
-                        fs.Write(pBuff, 0, CInt(picSize))
-
-                        Pic_Img2.Image = Image.FromStream(fs)
-
                         Marshal.FreeHGlobal(picPtr)
+                        fs = New FileStream(sCCTV_Folder_Path_Temp & "tmp2.jpg", FileMode.Create)
+                        fs.Write(pBuff, 0, CInt(picSize))
                         fs.Close()
+
+                        Pic_Img2.Image = Image.FromStream(New MemoryStream(pBuff, 0, CInt(picSize)))
 
                         fs = Nothing
                         pBuff = Nothing
 
                         picSize = 0
+                    Else
+                        Marshal.FreeHGlobal(picPtr)
                     End If
                 End If
                 '第三路
@@ -357,25 +362,26 @@ Public Class clsCCTV
                     picPtr = Marshal.AllocHGlobal(CInt(allocCount))
                     picSize = 0
 
-                    If PlayM4_GetJPEG(m_lRealHandle_3, picPtr, allocCount, picSize) Then
+                    If PlayM4_GetJPEG(NET_DVR_GetRealPlayerIndex(m_lRealHandle_3), picPtr, allocCount, picSize) Then
                         Dim fs As FileStream
-                        fs = New FileStream(sCCTV_Folder_Path_Temp & "tmp3.jpg", FileMode.Create)
                         Dim pBuff() As Byte
                         pBuff = New [Byte](picSize) {}
 
                         Marshal.Copy(picPtr, pBuff, 0, CInt(picSize))
-                        fs.Write(pBuff, 0, CInt(picSize))
-
-                        Pic_Img3.Image = Image.FromStream(fs)
-
                         Marshal.FreeHGlobal(picPtr)
+                        fs = New FileStream(sCCTV_Folder_Path_Temp & "tmp3.jpg", FileMode.Create)
+                        fs.Write(pBuff, 0, CInt(picSize))
                         fs.Close()
+
+                        Pic_Img3.Image = Image.FromStream(New MemoryStream(pBuff, 0, CInt(picSize)))
 
                         fs = Nothing
                         pBuff = Nothing
 
                         picSize = 0
 
+                    Else
+                        Marshal.FreeHGlobal(picPtr)
                     End If
 
                 End If
@@ -386,25 +392,26 @@ Public Class clsCCTV
                     picPtr = Marshal.AllocHGlobal(CInt(allocCount))
                     picSize = 0
 
-                    If PlayM4_GetJPEG(m_lRealHandle_4, picPtr, allocCount, picSize) Then
+                    If PlayM4_GetJPEG(NET_DVR_GetRealPlayerIndex(m_lRealHandle_4), picPtr, allocCount, picSize) Then
                         Dim fs As FileStream
-                        fs = New FileStream(sCCTV_Folder_Path_Temp & "tmp4.jpg", FileMode.Create)
                         Dim pBuff() As Byte
                         pBuff = New [Byte](picSize) {}
 
                         Marshal.Copy(picPtr, pBuff, 0, CInt(picSize))
-                        fs.Write(pBuff, 0, CInt(picSize))
-
-                        Pic_Img4.Image = Image.FromStream(fs)
-
                         Marshal.FreeHGlobal(picPtr)
+                        fs = New FileStream(sCCTV_Folder_Path_Temp & "tmp4.jpg", FileMode.Create)
+                        fs.Write(pBuff, 0, CInt(picSize))
                         fs.Close()
+
+                        Pic_Img4.Image = Image.FromStream(New MemoryStream(pBuff, 0, CInt(picSize)))
 
                         fs = Nothing
                         pBuff = Nothing
 
                         picSize = 0
 
+                    Else
+                        Marshal.FreeHGlobal(picPtr)
                     End If
 
                 End If
@@ -459,24 +466,25 @@ Public Class clsCCTV
                 picPtr = Marshal.AllocHGlobal(CInt(allocCount))
                 picSize = 0
 
-                If PlayM4_GetJPEG(m_lRealHandle_1, picPtr, allocCount, picSize) Then
+                If PlayM4_GetJPEG(NET_DVR_GetRealPlayerIndex(m_lRealHandle_1), picPtr, allocCount, picSize) Then
                     Dim fs As FileStream
-                    fs = New FileStream(sCCTV_Folder_Path_Temp & "t1.jpg", FileMode.Create)
                     Dim pBuff() As Byte
                     pBuff = New [Byte](picSize) {}
 
                     Marshal.Copy(picPtr, pBuff, 0, CInt(picSize))
-                    fs.Write(pBuff, 0, CInt(picSize))
-
-                    Pic_Img1.Image = Image.FromStream(fs)
-
                     Marshal.FreeHGlobal(picPtr)
+                    fs = New FileStream(sCCTV_Folder_Path_Temp & "t1.jpg", FileMode.Create)
+                    fs.Write(pBuff, 0, CInt(picSize))
                     fs.Close()
+
+                    Pic_Img1.Image = Image.FromStream(New MemoryStream(pBuff, 0, CInt(picSize)))
 
                     fs = Nothing
                     pBuff = Nothing
 
                     picSize = 0
+                Else
+                    Marshal.FreeHGlobal(picPtr)
                 End If
             End If
 
@@ -593,8 +601,8 @@ Public Class clsCCTV
                 Dim NET_DVR_ClientInfo3 = New clsCCTV.NET_DVR_CLIENTINFO()
                 NET_DVR_ClientInfo3.hPlayWnd = Pic_Prev3.Handle
                 ' Cameras 3 and 4 use Convert.ToInt32 where cameras 1 and 2 use Val. A value it
-                ' cannot convert throws, and the outer Catch swallows it, so any later camera is
-                ' also left without a preview.
+                ' cannot convert throws, and the outer Catch shows it in the status bar; any later
+                ' camera is also left without a preview.
                 NET_DVR_ClientInfo3.lChannel = Convert.ToInt32(iChanel_No_3)
                 NET_DVR_ClientInfo3.lLinkMode = 0
                 NET_DVR_ClientInfo3.sMultiCastIP = ""
@@ -625,7 +633,7 @@ Public Class clsCCTV
                 End If
             End If
         Catch ex As Exception
-
+            st.Items("MSG").Text = "MSG:- " & ex.Message
         End Try
     End Sub
 

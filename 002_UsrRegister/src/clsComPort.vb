@@ -86,6 +86,8 @@ Public Class clsComPort
             End If
             ' The integer from Flow_Control is used as a Handshake value.
             com1.Handshake = iFlow_Control
+            ' A read waits at most one tick, so a scale that sends no line end can't hold the UI.
+            com1.ReadTimeout = iTM_Interval
             Tm.Interval = iTM_Interval
             Tm.Enabled = True ''' Start reading from the port
         Catch ex As Exception
@@ -159,11 +161,11 @@ Public Class clsComPort
             End If
             BackStr = ReturnStr
 
-            If Len(BackStr) > 1 Then
+            If Len(BackStr) > 1 And iTotal_String_Len > 0 Then
                 ' Cuts the buffer into fixed-length frames. With 25 characters and a length of 10,
                 ' frames start at 1 and 11, and the 5 characters at 21 are skipped as a partial
                 ' frame. The end value is fixed when the loop starts and does not shrink with
-                ' BackStr.
+                ' BackStr. A length of 0 (an empty setting) cuts no frames.
                 For intPack = 1 To Len(BackStr) Step iTotal_String_Len
                     ReturnStr = Mid$(BackStr, intPack, iTotal_String_Len)
                     If Len(ReturnStr) <> iTotal_String_Len Then
@@ -248,10 +250,10 @@ Public Class clsComPort
                         ' A format containing "." keeps decimals, e.g. "126.5" with "#######.00"
                         ' gives "126.50". Otherwise CLng rounds to a whole number.
                         If InStr(iCharFormat, ".") Then
-                            D = Double.Parse(iTmp2)
+                            D = Double.Parse(iTmp2, Globalization.CultureInfo.InvariantCulture)
                             iNewWeigh = sz & D.ToString(iCharFormat)
                         Else
-                            iNewWeigh = sz & CLng(iTmp2)
+                            iNewWeigh = sz & CLng(Double.Parse(iTmp2, Globalization.CultureInfo.InvariantCulture))
                         End If
                         iTmp2 = ""
                     End If
@@ -283,7 +285,7 @@ aa:
             iTmp2 = "" : iTmp = "" : iTmp1 = ""
             System.Windows.Forms.Application.DoEvents()
             ' ReadLine returns text up to the port's NewLine value and waits until one arrives or
-            ' the read times out.
+            ' the read times out (ReadTimeout, one tick).
             ReturnStr = com1.ReadLine
 
             If ReturnStr = "" Then
@@ -331,8 +333,9 @@ aa:
                 If InStr(iTmp2, ".") = 0 Then
 
                     If iIsDecimalePoint And iTmp2 <> 0 Then
-                        ' No zero padding is added here. With 2 decimals, "12650" becomes
-                        ' "126.50".
+                        ' Short values get leading zeros first. With 2 decimals, "12650" becomes
+                        ' "126.50" and "5" becomes "0.05".
+                        iTmp2 = iTmp2.PadLeft(iDecimalePoint + 1, "0"c)
                         iTmp2 = Mid$(iTmp2, 1, Len(iTmp2) - iDecimalePoint) & "." & Mid$(iTmp2, Len(iTmp2) - iDecimalePoint + 1, iDecimalePoint)
 
                     End If
@@ -340,12 +343,12 @@ aa:
 
 
                 If InStr(iCharFormat, ".") Then
-                    D = Double.Parse(iTmp2)
+                    D = Double.Parse(iTmp2, Globalization.CultureInfo.InvariantCulture)
 
                     iNewWeigh = sz & D.ToString(iCharFormat)
 
                 Else
-                    iNewWeigh = sz & CLng(iTmp2)
+                    iNewWeigh = sz & CLng(Double.Parse(iTmp2, Globalization.CultureInfo.InvariantCulture))
 
                 End If
 
@@ -356,6 +359,8 @@ aa:
 1:
             Exit Sub
 
+        Catch ex As TimeoutException
+            ' No whole line within the read timeout: this tick reads nothing.
         Catch ex As Exception
             ErrorLogWrite(Reflection.MethodInfo.GetCurrentMethod.Name, Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString, ex.Message, ex.Source, BtMsgType.BtError, True)
         Finally

@@ -207,6 +207,10 @@ Public Class clsConnection
                 Access_Con.Open()
                 Access_Tran = Access_Con.BeginTransaction
                 Access_Cmd = New OleDbCommand(sStr, Access_Con)
+                Access_Cmd.Parameters.Add("@P1", OleDbType.Binary).Value = iP1
+                Access_Cmd.Parameters.Add("@P2", OleDbType.Binary).Value = iP2
+                Access_Cmd.Parameters.Add("@P3", OleDbType.Binary).Value = iP3
+                Access_Cmd.Parameters.Add("@P4", OleDbType.Binary).Value = iP4
                 Access_Cmd.CommandType = CommandType.Text
                 Access_Cmd.Transaction = Access_Tran
                 Access_Cmd.ExecuteNonQuery()
@@ -217,7 +221,8 @@ Public Class clsConnection
         Catch ex As Exception
             Call ErrorLogWrite(Reflection.MethodBase.GetCurrentMethod.Name, Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString(), ex.Message, _
                                 sStr, BtMsgType.BtError, True)
-            bTran.Rollback()
+            If bTran IsNot Nothing Then bTran.Rollback()
+            If Access_Tran IsNot Nothing Then Access_Tran.Rollback()
         Finally
             If pDataBase_Type = DataBase_Type.SQL_Server Then
                 Cmd = Nothing
@@ -285,7 +290,8 @@ Public Class clsConnection
         Catch ex As Exception
             Call ErrorLogWrite(Reflection.MethodBase.GetCurrentMethod.Name, Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString(), _
                                ex.Message, sStr, BtMsgType.BtError, True)
-            bTran.Rollback()
+            If bTran IsNot Nothing Then bTran.Rollback()
+            If Access_Tran IsNot Nothing Then Access_Tran.Rollback()
         Finally
             If pDataBase_Type = DataBase_Type.SQL_Server Then
                 Cmd = Nothing
@@ -466,7 +472,8 @@ Public Class clsConnection
         Catch ex As Exception
             Call ErrorLogWrite(Reflection.MethodBase.GetCurrentMethod.Name, Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString(), ex.Message, sStr, BtMsgType.BtError, True)
             iResult = -1
-            bTran.Rollback()
+            If bTran IsNot Nothing Then bTran.Rollback()
+            If Access_Tran IsNot Nothing Then Access_Tran.Rollback()
         Finally
             If pDataBase_Type = DataBase_Type.SQL_Server Then
                 Cmd = Nothing
@@ -484,6 +491,7 @@ Public Class clsConnection
 
 
         End Try
+        Return iResult
     End Function
 
     Public Shared Function CheckConnection(ByVal sConStr As String) As Boolean
@@ -544,7 +552,7 @@ Public Class clsConnection
             Cmd = New SqlCommand(sStr, Con)
             Cmd.CommandType = CommandType.Text
             Con.Open()
-            Dr = Cmd.ExecuteReader
+            Dr = Cmd.ExecuteReader(CommandBehavior.CloseConnection)
             Return Dr
         Catch ex As Exception
             Call ErrorLogWrite(Reflection.MethodBase.GetCurrentMethod.Name, Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString(), ex.Message, sStr, BtMsgType.BtError, True)
@@ -784,7 +792,7 @@ Public Class clsConnection
             With al
                 If iDs.Tables(0).Rows.Count > 0 Then
                     For I = 0 To iDs.Tables(0).Rows.Count - 1
-                        If String.IsNullOrEmpty(iDs.Tables(0).Rows(I).Item(0)) = False Then
+                        If String.IsNullOrEmpty(iDs.Tables(0).Rows(I).Item(0).ToString) = False Then
                             .Add(New StructureCombo((iDs.Tables(0).Rows(I).Item(0).ToString), Val(iDs.Tables(0).Rows(I).Item(1))))
                         End If
                     Next
@@ -908,7 +916,7 @@ Public Class clsConnection
             TmpDs = FillDataTable(sQueryString, "tbl", TmpDs, ConType)
             If TmpDs.Tables(0).Rows.Count > 0 Then
 
-                GetCode2Name = IIf(IsDBNull(TmpDs.Tables(0).Rows(0).Item(0).ToString), 0, _
+                GetCode2Name = IIf(IsDBNull(TmpDs.Tables(0).Rows(0).Item(0)), sDefaultValue, _
                 TmpDs.Tables(0).Rows(0).Item(0).ToString)
             End If
             TmpDs = Nothing
@@ -1033,6 +1041,11 @@ Public Class clsConnection
             Call ErrorLogWrite(Reflection.MethodBase.GetCurrentMethod.Name, Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString(), ex.Message, sStr, BtMsgType.BtError, True)
 
         Finally
+            If pDataBase_Type = DataBase_Type.SQL_Server Then
+                If Con.State = ConnectionState.Open Then Con.Close()
+            ElseIf pDataBase_Type = DataBase_Type.Access Then
+                If Access_Con.State = ConnectionState.Open Then Access_Con.Close()
+            End If
         End Try
         Return iResult
     End Function
@@ -1077,6 +1090,7 @@ Public Class clsConnection
             Cmd_MDB.CommandType = CommandType.Text
             Cmd_MDB.ExecuteNonQuery()
             Con_MDB.Close()
+            iResult = True
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try

@@ -87,10 +87,10 @@ Public Class clsIniFile
 
             Dim node As XmlNode = doc.SelectSingleNode(NodeName)
 
-            ' If the node is missing, a message box is shown, but the file is still saved
-            ' unchanged and the function returns True.
+            ' If the node is missing, a message box is shown, the file is left as it is and the
+            ' function returns False.
             If Not node Is Nothing Then node.InnerText = sNewValues _
-            Else MsgBox("Couldn't find Bob.")
+            Else MsgBox("Couldn't find Bob.") : Exit Function
 
             doc.Save(sPath)
 
@@ -131,7 +131,7 @@ Public Class clsIniFile
                 Password = iniXmlNode.ChildNodes.Item(3).InnerText
                 Mode = iniXmlNode.ChildNodes.Item(4).InnerText
                 Version = iniXmlNode.ChildNodes.Item(5).InnerText
-                ' Text values are converted implicitly to the Integer and Boolean property types.
+                ' Text values are converted implicitly to the Integer property types.
                 ' Text that cannot be converted throws and ends the read.
                 DataBase_Type = iniXmlNode.ChildNodes.Item(6).InnerText
                 Access_Main_Db_Path = iniXmlNode.ChildNodes.Item(7).InnerText
@@ -159,7 +159,7 @@ Public Class clsIniFile
     Private m_User_Name As String
     Private m_Password As String
     Private m_Mode As String
-    Private m_Version As Integer
+    Private m_Version As String
 
     Public Property Server_Name() As String
         Get
@@ -202,15 +202,11 @@ Public Class clsIniFile
             Me.m_Mode = Value
         End Set
     End Property
-    ''' <summary>
-    ''' This property is declared Boolean but backed by an Integer field, so only True or False ever
-    ''' reaches the field.
-    ''' </summary>
-    Public Property Version() As Boolean
+    Public Property Version() As String
         Get
             Return Me.m_Version
         End Get
-        Set(ByVal Value As Boolean)
+        Set(ByVal Value As String)
             Me.m_Version = Value
         End Set
     End Property

@@ -20,13 +20,15 @@ Public Class clsUser
             pDsUserRight = Dw
 
         Catch ex As Exception
-            Dim abc = ex
+            ' No rights are kept from an earlier user.
+            pDsUserRight = Nothing
+            Call ErrorLogWrite(Reflection.MethodBase.GetCurrentMethod.Name, Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString(), ex.Message, ex.Source, BtMsgType.BtError, True)
         End Try
     End Sub
 
     ''' <summary>
-    ''' Fill_User_Right_Data_Set must run first. Otherwise pDsUserRight is Nothing, the error is
-    ''' swallowed, and the rights flags keep their previous values.
+    ''' Fill_User_Right_Data_Set must run first. Otherwise pDsUserRight is Nothing, the lookup fails
+    ''' and every rights flag is set False.
     ''' </summary>
     Public Sub GetUserRight(ByVal iFormKey As Integer)
         Dim AV As DataView
@@ -65,7 +67,10 @@ Public Class clsUser
             AV = Nothing
 
         Catch ex As Exception
-
+            ModVariable.RightAdd = False
+            ModVariable.RightEdit = False
+            ModVariable.RightDelete = False
+            ModVariable.RightView = False
         End Try
     End Sub
 

@@ -90,6 +90,17 @@ Public Class ErrorLogIniFileTests
         Assert.Contains(" From : USER DLL ", sEntry)
     End Sub
 
+    ''' <summary>A log file that another holder keeps locked is shown once, not logged again.</summary>
+    <Fact>
+    Public Sub LockedErrorLogIsShownOnce()
+        Dim sLog As String = Application.StartupPath & "\ErrorLog\Log-" & Now.Month & "-" & Now.Year & ".txt"
+        Assert.True(ErrorLogWrite("Save_Weighment", RaiseError:=False))
+        Using oLock As New FileStream(sLog, FileMode.Open, FileAccess.ReadWrite, FileShare.None), oAns As New DialogAnswerer
+            Assert.False(ErrorLogWrite("Save_Weighment", "frmWeighment", "Weight not read"))
+            Assert.Equal(1, oAns.Seen.Count)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub CreatedFileIsReadBackAndUpdated()
         Dim sPath As String = Path.GetTempFileName()

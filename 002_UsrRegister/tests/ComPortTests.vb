@@ -196,6 +196,57 @@ Public Class ComPortTests
         Assert.Equal("111.00", oPort.iNewWeigh)
     End Sub
 
+    ''' <summary>The scale's weight gets its decimal point as the weighbridge's does, a short one
+    ''' after leading zeros.</summary>
+    <Fact>
+    Public Sub ScaleWeightGetsItsDecimalPoint()
+        Open("Weighing_Type", "1", "Total_String_Len", "8", "Char_Start_From", "3", "Char_Len", "6",
+             "Is_Decimal_Point", "True", "Decimal_Point_In_String", "3", "sChar_Format", "0.00000")
+        Scale("W     45")
+        Pump(Function() oPort.iNewWeigh IsNot Nothing)
+        Assert.Equal("0.04500", oPort.iNewWeigh)
+    End Sub
+
+    ''' <summary>A scale that sends no line end leaves the weight and doesn't hold the reader.</summary>
+    <Fact>
+    Public Sub ScaleWithoutLineEndDoesNotHoldTheReader()
+        Open("Weighing_Type", "1", "Total_String_Len", "8", "Char_Start_From", "3", "Char_Len", "6")
+        Machine("W 0126.5")
+        ' A reader that waits for the line end gets it after 3 s.
+        Using oWatch As New Threading.Timer(Sub() Machine(vbLf), Nothing, 3000, Timeout.Infinite)
+            Dim oClock As Stopwatch = Stopwatch.StartNew()
+            Pump(Function() False, 500)
+            Assert.InRange(oClock.ElapsedMilliseconds, 0, 2000)
+        End Using
+        Assert.Null(oPort.iNewWeigh)
+    End Sub
+
+    ''' <summary>An empty frame length cuts no frames and doesn't hold the reader.</summary>
+    <Fact>
+    Public Sub EmptyFrameLengthReadsNothing()
+        Open("Total_String_Len", "")
+        Machine("    126.56")
+        Dim oRead As New Thread(AddressOf oPort.Receive_From_WeighBridge) With {.IsBackground = True}
+        oRead.Start()
+        Assert.True(oRead.Join(3000))
+        Assert.Null(oPort.iNewWeigh)
+    End Sub
+
+    ''' <summary>The weight's point is read as a point whatever the machine's culture.</summary>
+    <Fact>
+    Public Sub WeightIsReadAlikeInACommaCulture()
+        Dim oCulture As Globalization.CultureInfo = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Open("Is_Decimal_Point", "True", "Decimal_Point_In_String", "2")
+            Assert.Equal("126,50", WeightFor("     12650"))
+            Open("sChar_Format", "0")
+            Assert.Equal("127", WeightFor("    126.56"))
+        Finally
+            Thread.CurrentThread.CurrentCulture = oCulture
+        End Try
+    End Sub
+
     ''' <summary>
     ''' A line shorter than Total_String_Len leaves the last weight. ReadLine ends a line at Chr(10),
     ''' so no line holds Chr(TChar) (10) and the field counts from the line's start.

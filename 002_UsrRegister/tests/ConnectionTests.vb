@@ -10,6 +10,8 @@ Public Class ConnectionTests
     Implements IDisposable
 
     Private Const ConStr As String = "SERVER=127.0.0.1;UID=sa;PWD=sa;DATABASE=WehingDB"
+    ''' <summary>No server listens on port 1.</summary>
+    Private Const NoServer As String = "SERVER=127.0.0.1,1;UID=sa;PWD=sa;DATABASE=WehingDB;Connect Timeout=1"
 
     Public Sub New()
         pDataBase_Type = clsConnection.DataBase_Type.SQL_Server
@@ -144,6 +146,7 @@ Public Class ConnectionTests
     Public Sub GetCode2NameReadsTheFirstValue()
         Using oAns As New DialogAnswerer
             Assert.Equal("2", clsConnection.GetCode2Name(" Select FormKey From tblUserRight Where UsrRightUsrCode = 9001 And RightEdit = 1"))
+            Assert.Equal("none", clsConnection.GetCode2Name(" Select Max(FormKey) From tblUserRight Where UsrRightUsrCode = 9999", , "none"))
             Assert.Empty(oAns.Seen)
         End Using
     End Sub
@@ -167,6 +170,10 @@ Public Class ConnectionTests
             Dim oItems As ArrayList = oCmb.DataSource
             Assert.Equal({"1", "2", "All"}, oItems.Cast(Of StructureCombo).Select(Function(o) o.Name))
             Assert.Equal({9001, 9001, -1}, oItems.Cast(Of StructureCombo).Select(Function(o) o.Id))
+            ' A row whose shown column is NULL is left out.
+            Db("Insert Into tblUserRight (UsrRightUsrCode, FormKey) Values (@p0, 3)", 9001)
+            clsConnection.FillComboManualy(oCmb, "tblUserRight", "RightView", "FormKey", "UsrRightUsrCode = 9001")
+            Assert.Equal({1, 2}, CType(oCmb.DataSource, ArrayList).Cast(Of StructureCombo).Select(Function(o) o.Id))
             Assert.Empty(oAns.Seen)
         End Using
     End Sub
@@ -243,6 +250,18 @@ Public Class ConnectionTests
         End Using
     End Sub
 
+    ''' <summary>A server out of reach is shown, and the jobs answer as for a failed statement.</summary>
+    <Fact>
+    Public Sub UnreachableServerGivesFalseOrMinusOne()
+        clsConnection.ConStrComp = NoServer
+        Using oAns As New DialogAnswerer
+            Assert.False(clsConnection.ExicuteNoneQuery(" Delete From tblUserRight Where UsrRightUsrCode = 9001"))
+            Assert.False(clsConnection.ExicuteNoneQuery_Para(" Delete From tblUserRight Where UsrRightUsrCode = 9001", {1}, {2}, {3}, {4}))
+            Assert.Equal(-1, clsConnection.RecordExist(" Select count(*) From tblUserRight"))
+            Assert.Equal(3, oAns.Seen.Count)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub UserRightsComeFromTheUsersRow()
         Dim oAdd As New ToolStripButton With {.Name = "TLAdd", .Enabled = False}
@@ -268,5 +287,17 @@ Public Class ConnectionTests
         iUserType = 0
         oUser.GetUserRight(1)
         Assert.Equal({True, True, True, True}, {RightAdd, RightEdit, RightDelete, RightView})
+    End Sub
+
+    ''' <summary>Rights that aren't loaded are none, not the earlier form's.</summary>
+    <Fact>
+    Public Sub UserRightsNotLoadedAreNone()
+        UserID = 9001 : iUserType = 1
+        Dim oUser As New clsUser
+        oUser.Fill_User_Right_Data_Set()
+        oUser.GetUserRight(1)
+        Assert.True(RightAdd)
+        Call New clsUser().GetUserRight(1)
+        Assert.Equal({False, False, False, False}, {RightAdd, RightEdit, RightDelete, RightView})
     End Sub
 End Class

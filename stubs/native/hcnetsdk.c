@@ -4,9 +4,9 @@
  * given and reaches only this machine (127.0.0.0/8), where a listener stands for the device; any
  * other address, or no listener, fails with error 7 and nothing is sent. Each login holds its
  * connection under its own user ID, each preview gets a handle, and a capture writes the stand-in
- * picture (picture.h) at the path exactly as given; the player stand-in (playctrl.c) asks
- * HCNetSDK_Preview_Live whether its port is such a preview. Errors use the SDK's numbers, read
- * through NET_DVR_GetLastError. */
+ * picture (picture.h) at the path exactly as given. A live preview plays on a player port of its
+ * own (NET_DVR_GetRealPlayerIndex); the player stand-in (playctrl.c) asks HCNetSDK_Port_Preview
+ * which preview a port plays. Errors use the SDK's numbers, read through NET_DVR_GetLastError. */
 #include <stdio.h>
 #include <unistd.h>
 #include <arpa/inet.h>
@@ -23,6 +23,7 @@
 #define ERR_MAXUSERNUM 52
 #define MAX_USERS 32
 #define MAX_PLAYS 64
+#define PORT_BASE 100                /* preview handle h plays on player port h + PORT_BASE */
 
 typedef struct {                     /* clsCCTV.NET_DVR_DEVICEINFO_V30 */
     unsigned char sSerialNumber[48];
@@ -45,8 +46,9 @@ static int fail(int err, int result) { last_error = err; return result; }
 static int user_ok(int id) { return id >= 0 && id < MAX_USERS && user_sock[id]; }
 static int play_ok(int h) { return h >= 0 && h < MAX_PLAYS && play_user[h]; }
 
-/* Not the SDK's: whether lRealHandle is a preview that neither StopRealPlay nor Cleanup has ended. */
-int HCNetSDK_Preview_Live(int lRealHandle) { return play_ok(lRealHandle); }
+/* Not the SDK's: the preview that player port nPort plays, while neither StopRealPlay nor Cleanup
+ * has ended it; else -1. */
+int HCNetSDK_Port_Preview(int nPort) { return play_ok(nPort - PORT_BASE) ? nPort - PORT_BASE : -1; }
 
 int NET_DVR_Init(void) { inited = 1; last_error = 0; return 1; }
 int NET_DVR_GetLastError(void) { return last_error; }
@@ -104,6 +106,13 @@ int NET_DVR_RealPlay_V30(int lUserID, CLIENTINFO *lpClientInfo, void *fRealDataC
     if (h == MAX_PLAYS) return fail(ERR_MAXLINK, -1);
     play_user[h] = lUserID + 1;
     return fail(0, h);
+}
+
+int NET_DVR_GetRealPlayerIndex(int lRealHandle)
+{
+    if (!inited) return fail(ERR_NOINIT, -1);
+    if (!play_ok(lRealHandle)) return fail(ERR_PARAMETER, -1);
+    return fail(0, lRealHandle + PORT_BASE);
 }
 
 int NET_DVR_StopRealPlay(int lRealHandle)
