@@ -40,18 +40,18 @@ Public Class clsIniFile
             objWtr.Indent = True
             objWtr.IndentChars = ("    ")
 
-            Using xmlWriter__1 As XmlWriter = XmlWriter.Create(sPath, objWtr)
-                xmlWriter__1.WriteStartElement("System")
-                xmlWriter__1.WriteElementString("Server", sServerName)
-                xmlWriter__1.WriteElementString("DataBase", "" & MainDB & "")
-                xmlWriter__1.WriteElementString("User", sUser)
-                xmlWriter__1.WriteElementString("Pass", sPass)
-                xmlWriter__1.WriteElementString("Mode", sMode)
+            Using writer As XmlWriter = XmlWriter.Create(sPath, objWtr)
+                writer.WriteStartElement("System")
+                writer.WriteElementString("Server", sServerName)
+                writer.WriteElementString("DataBase", "" & MainDB & "")
+                writer.WriteElementString("User", sUser)
+                writer.WriteElementString("Pass", sPass)
+                writer.WriteElementString("Mode", sMode)
                 ' Readers go by position, not element name, so this name is never matched.
-                xmlWriter__1.WriteElementString("Verstion", "1.1")
-                xmlWriter__1.WriteEndElement()
-                xmlWriter__1.Flush()
-                xmlWriter__1.Close()
+                writer.WriteElementString("Verstion", "1.1")
+                writer.WriteEndElement()
+                writer.Flush()
+                writer.Close()
             End Using
             bSts = True
             objWtr = Nothing
