@@ -19,15 +19,15 @@ Module ModConnection
     Public DataTransection As SqlTransaction
     Public DataCmd As SqlCommand
 
-    Public Function FillDataSet(ByVal sStr As String, Optional ByVal ConType As Integer = 3) As DataSet
+    Public Function FillDataSet(ByVal sStr As String, Optional ByVal ConType As Integer = DB.Comp) As DataSet
         Try
             If Con.State = ConnectionState.Open Then
                 Con.Close()
             End If
 
-            If ConType = 1 Then
+            If ConType = DB.Mater Then
                 Con.ConnectionString = ConStrMaster
-            ElseIf ConType = 2 Then
+            ElseIf ConType = DB.Sys Then
                 Con.ConnectionString = ConStrSys
             Else
                 Con.ConnectionString = ConStrComp
@@ -48,15 +48,15 @@ Module ModConnection
         End Try
     End Function
 
-    Public Function FillDataTable(ByVal sStr As String, Optional ByVal TblNm As String = "", Optional ByVal Ds As DataSet = Nothing, Optional ByVal ConType As Integer = 3) As DataSet
+    Public Function FillDataTable(ByVal sStr As String, Optional ByVal TblNm As String = "", Optional ByVal Ds As DataSet = Nothing, Optional ByVal ConType As Integer = DB.Comp) As DataSet
         Try
             If Con.State = ConnectionState.Open Then
                 Con.Close()
             End If
 
-            If ConType = 1 Then
+            If ConType = DB.Mater Then
                 Con.ConnectionString = ConStrMaster
-            ElseIf ConType = 2 Then
+            ElseIf ConType = DB.Sys Then
                 Con.ConnectionString = ConStrSys
             Else
                 Con.ConnectionString = ConStrComp
@@ -79,7 +79,7 @@ Module ModConnection
         End Try
     End Function
 
-    Public Function ExicuteNoneQuery(ByVal sStr As String, Optional ByVal ConType As Integer = 3) As Boolean
+    Public Function ExicuteNoneQuery(ByVal sStr As String, Optional ByVal ConType As Integer = DB.Comp) As Boolean
         Try
             ExicuteNoneQuery = False
 
@@ -87,9 +87,9 @@ Module ModConnection
                 Con.Close()
             End If
 
-            If ConType = 1 Then
+            If ConType = DB.Mater Then
                 Con.ConnectionString = ConStrMaster
-            ElseIf ConType = 2 Then
+            ElseIf ConType = DB.Sys Then
                 Con.ConnectionString = ConStrSys
             Else
                 Con.ConnectionString = ConStrComp
@@ -121,7 +121,7 @@ Module ModConnection
         End Try
     End Function
 
-    Public Function ExicuteNoneQueryWithoutTransection(ByVal sStr As String, Optional ByVal ConType As Integer = 3) As Boolean
+    Public Function ExicuteNoneQueryWithoutTransection(ByVal sStr As String, Optional ByVal ConType As Integer = DB.Comp) As Boolean
 
         Try
             ExicuteNoneQueryWithoutTransection = False
@@ -130,9 +130,9 @@ Module ModConnection
                 Con.Close()
             End If
 
-            If ConType = 1 Then
+            If ConType = DB.Mater Then
                 Con.ConnectionString = ConStrMaster
-            ElseIf ConType = 2 Then
+            ElseIf ConType = DB.Sys Then
                 Con.ConnectionString = ConStrSys
             Else
                 Con.ConnectionString = ConStrComp
@@ -160,15 +160,15 @@ Module ModConnection
         End Try
     End Function
 
-    Public Function RecordExist(ByVal sStr As String, Optional ByVal ConType As Integer = 3) As Integer
+    Public Function RecordExist(ByVal sStr As String, Optional ByVal ConType As Integer = DB.Comp) As Integer
         Dim iResult As Integer = 0
         Try
             If Con.State = ConnectionState.Open Then
                 Con.Close()
             End If
-            If ConType = 1 Then
+            If ConType = DB.Mater Then
                 Con.ConnectionString = ConStrMaster
-            ElseIf ConType = 2 Then
+            ElseIf ConType = DB.Sys Then
                 Con.ConnectionString = ConStrSys
             Else
                 Con.ConnectionString = ConStrComp
@@ -216,14 +216,14 @@ Module ModConnection
         End Try
     End Function
 
-    Public Function ExecuteReader(ByVal sStr As String, Optional ByVal ConType As Integer = 3) As SqlDataReader
+    Public Function ExecuteReader(ByVal sStr As String, Optional ByVal ConType As Integer = DB.Comp) As SqlDataReader
         Dim Reader As SqlDataReader = Nothing
         Dim TmpReader As SqlDataReader = Nothing
         Try
             If Con.State = ConnectionState.Open Then Con.Close()
-            If ConType = 1 Then
+            If ConType = DB.Mater Then
                 Con.ConnectionString = ConStrMaster
-            ElseIf ConType = 2 Then
+            ElseIf ConType = DB.Sys Then
                 Con.ConnectionString = ConStrSys
             Else
                 Con.ConnectionString = ConStrComp
@@ -242,13 +242,13 @@ Module ModConnection
         Finally
         End Try
     End Function
-    Public Function Excute_SP(ByVal Cmd As SqlCommand, Optional ByVal ConType As Integer = 3) As Boolean
+    Public Function Excute_SP(ByVal Cmd As SqlCommand, Optional ByVal ConType As Integer = DB.Comp) As Boolean
         Try
             Excute_SP = False
             If Con.State = ConnectionState.Open Then Con.Close()
-            If ConType = 1 Then
+            If ConType = DB.Mater Then
                 Con.ConnectionString = ConStrMaster
-            ElseIf ConType = 2 Then
+            ElseIf ConType = DB.Sys Then
                 Con.ConnectionString = ConStrSys
             Else
                 Con.ConnectionString = ConStrComp
@@ -270,7 +270,7 @@ Module ModConnection
     Public Function GetConnectionString(ByVal sServer As String, ByVal sUID As String, ByVal sPWD As String, ByVal sDBaseName As String, ByVal sMode As Integer) As String
         GetConnectionString = ""
         Try
-            If sMode = 0 Then
+            If sMode = SqlModeType.WondowsMode Then
                 GetConnectionString = "SERVER=" & sServer.Trim & ";Integrated Security=SSPI;Persist Security Info=False;DATABASE=" & sDBaseName.Trim & ""
             Else
                 GetConnectionString = "SERVER=" & sServer.Trim & ";UID=" & sUID.Trim & ";PWD=" & sPWD.Trim & ";DATABASE=" & sDBaseName.Trim & ""
@@ -281,13 +281,13 @@ Module ModConnection
         End Try
     End Function
 
-    Public Function GetKey(ByVal SP_Name As String, Optional ByVal ConType As Integer = 3) As Long
+    Public Function GetKey(ByVal SP_Name As String, Optional ByVal ConType As Integer = DB.Comp) As Long
         Try
             If Con.State = ConnectionState.Open Then Con.Close()
 
-            If ConType = 1 Then
+            If ConType = DB.Mater Then
                 Con.ConnectionString = ConStrMaster
-            ElseIf ConType = 2 Then
+            ElseIf ConType = DB.Sys Then
                 Con.ConnectionString = ConStrSys
             Else
                 Con.ConnectionString = ConStrComp
@@ -311,7 +311,7 @@ Module ModConnection
     End Function
 
 
-    Public Function GetMaxCode(ByVal sCodeField As String, ByVal sTableName As String, Optional ByVal sWhereCondition As String = "", Optional ByVal ConType As Integer = 3, Optional ByVal sDefaultValue As String = "0") As Integer
+    Public Function GetMaxCode(ByVal sCodeField As String, ByVal sTableName As String, Optional ByVal sWhereCondition As String = "", Optional ByVal ConType As Integer = DB.Comp, Optional ByVal sDefaultValue As String = "0") As Integer
         Dim sSQL As String
         Try
             If sWhereCondition = "" Then
@@ -334,7 +334,7 @@ Module ModConnection
         End Try
     End Function
 
-    Public Function GetCode2Name(ByVal sQueryString As String, Optional ByVal ConType As Integer = 3, Optional ByVal sDefaultValue As String = "") As String
+    Public Function GetCode2Name(ByVal sQueryString As String, Optional ByVal ConType As Integer = DB.Comp, Optional ByVal sDefaultValue As String = "") As String
         Dim iDefault As String = sDefaultValue
         Try
             TmpDs = Nothing
@@ -350,13 +350,13 @@ Module ModConnection
         Return iDefault
     End Function
 
-    Public Function OpenDataConnection(Optional ByVal ConType As Integer = 3) As Boolean
+    Public Function OpenDataConnection(Optional ByVal ConType As Integer = DB.Comp) As Boolean
         Try
             OpenDataConnection = False
             If DataCon.State = ConnectionState.Open Then DataCon.Close()
-            If ConType = 1 Then
+            If ConType = DB.Mater Then
                 DataCon.ConnectionString = ConStrMaster
-            ElseIf ConType = 2 Then
+            ElseIf ConType = DB.Sys Then
                 DataCon.ConnectionString = ConStrSys
             Else
                 DataCon.ConnectionString = ConStrComp
@@ -380,14 +380,14 @@ Module ModConnection
 
     End Sub
 
-    Public Function ExecuteScalar(ByVal sStr As String, Optional ByVal ConType As Integer = 3) As Integer
+    Public Function ExecuteScalar(ByVal sStr As String, Optional ByVal ConType As Integer = DB.Comp) As Integer
         Dim Reader As SqlDataReader = Nothing
         ExecuteScalar = 0
         Try
             If Con.State = ConnectionState.Open Then Con.Close()
-            If ConType = 1 Then
+            If ConType = DB.Mater Then
                 Con.ConnectionString = ConStrMaster
-            ElseIf ConType = 2 Then
+            ElseIf ConType = DB.Sys Then
                 Con.ConnectionString = ConStrSys
             Else
                 Con.ConnectionString = ConStrComp
@@ -433,7 +433,7 @@ Module ModConnection
                 Exit Function
             Else
                 Result = "Select * from SysDatabases Where name='" & Replace(sDBaseName.Trim, "'", "''") & "'"
-                iDbs = FillDataSet(Result, 1)
+                iDbs = FillDataSet(Result, DB.Mater)
                 If iDbs.Tables(0).Rows.Count = 0 Then
                     Exit Function
                 Else
@@ -473,16 +473,16 @@ Module ModConnection
         Try
             Dim iTmpStr As String = String.Empty
             iTmpStr = " Select count(*) From tblCompanySetting Where SettingName ='" & Replace(iSetting_Name, "'", "''") & "' And CoCode = " & CoCode
-            iResult = RecordExist(iTmpStr, 3)
+            iResult = RecordExist(iTmpStr, DB.Comp)
             If iResult > 0 Then
                 ' update part
                 sSQL = " Update tblCompanySetting Set SettingValue ='" & Replace(iSetting_Value, "'", "''") & "'  Where SettingName ='" & Replace(iSetting_Name, "'", "''") & "' And CoCode = " & CoCode
-                Save_Setting_Value = ExicuteNoneQuery(sSQL, 3)
+                Save_Setting_Value = ExicuteNoneQuery(sSQL, DB.Comp)
             Else
                 ' insert part
                 sSQL = " Insert Into tblCompanySetting ( SettingName, SettingValue, SettingType, CoCode, YearID, UserID, EntryDate) " & _
                         "Values ('" & Replace(iSetting_Name, "'", "''") & "', '" & Replace(iSetting_Value, "'", "''") & "', 0, " & CoCode & ", " & YearID & ", 1,'" & Format(Now.Date, DateFormatStore) & "' ) "
-                Save_Setting_Value = ExicuteNoneQuery(sSQL, 3)
+                Save_Setting_Value = ExicuteNoneQuery(sSQL, DB.Comp)
             End If
         Catch exp As Exception
         End Try

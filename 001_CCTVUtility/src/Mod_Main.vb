@@ -67,7 +67,7 @@ Module Mod_Main
             DsGlobalMaster = New System.Data.DataSet
             sSql = " Select * From tblCompanySetting Where CoCode = " & CoCode
 
-            DsGlobalMaster = FillDataTable(sSql, "tblCompanySetting", DsGlobalMaster, 3)
+            DsGlobalMaster = FillDataTable(sSql, "tblCompanySetting", DsGlobalMaster, DB.Comp)
 
         Catch ex As Exception
 
