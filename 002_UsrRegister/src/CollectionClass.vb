@@ -56,7 +56,7 @@ Public Class CollectionClass
 		'remove by position or name--the argument will determine that
 		'on error (probably) is set to ok if the proper index is not passed or is not valid member
 		On Error Resume Next
-		mCol.Remove((Index))
+		mCol.Remove(Index)
 		' On Error Resume Next lets Remove continue after a bad position or key, so Err is checked
 		' right after the call.
 		If Err.Number <> 0 Then
@@ -93,7 +93,7 @@ Public Class CollectionClass
 			'Index value can be either the numerical index or the key, if exists
 			Try
                 ' A position or a key that is not found gives Nothing instead of an error.
-                Item = mCol.Item((Index))
+                Item = mCol.Item(Index)
 			Catch ex As Exception
 				'member not valid
 				Item = Nothing
@@ -104,7 +104,7 @@ Public Class CollectionClass
     Public ReadOnly Property FormItem(ByVal Index As Object) As Object Implements Interface1.FormItem
         Get
             Try
-                FormItem = mCol.Item((Index))
+                FormItem = mCol.Item(Index)
             Catch ex As Exception
                 'member not valid
                 FormItem = Nothing

@@ -69,10 +69,10 @@ Public Module ModErrorHand
     Private Sub GiveMsg(Optional ByVal Str As String = "", Optional ByVal Typ As BtMsgType = BtMsgType.BtError)
 
         If Typ = BtMsgType.BtError Then
-            MsgBox((Str), MsgBoxStyle.Critical, "Error")
+            MsgBox(Str, MsgBoxStyle.Critical, "Error")
 
         ElseIf Typ = BtMsgType.BtMessage Then
-            MsgBox((Str), MsgBoxStyle.Information, "Message")
+            MsgBox(Str, MsgBoxStyle.Information, "Message")
 
         ElseIf Typ = BtMsgType.BtQuestion Then
             MsgBox(Str, MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "Select")

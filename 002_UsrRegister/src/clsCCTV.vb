@@ -559,8 +559,7 @@ Public Class clsCCTV
                 ' The SDK renders directly into this window handle, so the PictureBox must already
                 ' have a handle and stay alive while previewing.
                 NET_DVR_ClientInfo1.hPlayWnd = Pic_Prev1.Handle
-                ' Val reads the leading number of the value and gives 0 when there is none.
-                NET_DVR_ClientInfo1.lChannel = CInt(Val(iChanel_No_1))
+                NET_DVR_ClientInfo1.lChannel = iChanel_No_1
                 ' Per the structure's own comment, 0 selects the main stream.
                 NET_DVR_ClientInfo1.lLinkMode = 0
                 NET_DVR_ClientInfo1.sMultiCastIP = ""
@@ -584,7 +583,7 @@ Public Class clsCCTV
             If bln_Active_Second_Camera Then
                 Dim NET_DVR_ClientInfo2 = New clsCCTV.NET_DVR_CLIENTINFO()
                 NET_DVR_ClientInfo2.hPlayWnd = Pic_Prev2.Handle
-                NET_DVR_ClientInfo2.lChannel = CInt(Val(iChanel_No_2))
+                NET_DVR_ClientInfo2.lChannel = iChanel_No_2
                 NET_DVR_ClientInfo2.lLinkMode = 0
                 NET_DVR_ClientInfo2.sMultiCastIP = ""
                 Dim objSafeHandle2 As New clsCCTV.RealDataCallBack(AddressOf RealDataCallBack_New)
@@ -600,10 +599,7 @@ Public Class clsCCTV
             If bln_Active_Third_Camera Then
                 Dim NET_DVR_ClientInfo3 = New clsCCTV.NET_DVR_CLIENTINFO()
                 NET_DVR_ClientInfo3.hPlayWnd = Pic_Prev3.Handle
-                ' Cameras 3 and 4 use Convert.ToInt32 where cameras 1 and 2 use Val. A value it
-                ' cannot convert throws, and the outer Catch shows it in the status bar; any later
-                ' camera is also left without a preview.
-                NET_DVR_ClientInfo3.lChannel = Convert.ToInt32(iChanel_No_3)
+                NET_DVR_ClientInfo3.lChannel = iChanel_No_3
                 NET_DVR_ClientInfo3.lLinkMode = 0
                 NET_DVR_ClientInfo3.sMultiCastIP = ""
                 Dim objSafeHandle3 As New clsCCTV.RealDataCallBack(AddressOf RealDataCallBack_New)
@@ -619,7 +615,7 @@ Public Class clsCCTV
             If bln_Active_Four_Camera Then
                 Dim NET_DVR_ClientInfo4 = New clsCCTV.NET_DVR_CLIENTINFO()
                 NET_DVR_ClientInfo4.hPlayWnd = Pic_Prev4.Handle
-                NET_DVR_ClientInfo4.lChannel = Convert.ToInt32(iChanel_No_4)
+                NET_DVR_ClientInfo4.lChannel = iChanel_No_4
                 NET_DVR_ClientInfo4.lLinkMode = 0
                 NET_DVR_ClientInfo4.sMultiCastIP = ""
                 Dim objSafeHandle4 As New clsCCTV.RealDataCallBack(AddressOf RealDataCallBack_New)

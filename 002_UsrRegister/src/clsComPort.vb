@@ -157,7 +157,7 @@ Public Class clsComPort
             If iString_Start_Char <> "" Then
                 ' Drops text before the first start character. If none is found, InStr is 0 and
                 ' the whole text is kept.
-                ReturnStr = Mid$(ReturnStr, CInt((IIf(InStr(ReturnStr, iString_Start_Char) = 0, 1, InStr(ReturnStr, iString_Start_Char)))))
+                ReturnStr = Mid$(ReturnStr, CInt(IIf(InStr(ReturnStr, iString_Start_Char) = 0, 1, InStr(ReturnStr, iString_Start_Char))))
             End If
             BackStr = ReturnStr
 
@@ -179,7 +179,7 @@ Public Class clsComPort
                             ' character. intPack is set to 1 so that Next moves to the frame after
                             ' the realigned one.
                             BackStr = Mid$(BackStr, intPack)
-                            BackStr = Mid$(BackStr, CInt((IIf(InStr(BackStr, iString_Start_Char) = 0, 1, InStr(BackStr, iString_Start_Char)))))
+                            BackStr = Mid$(BackStr, CInt(IIf(InStr(BackStr, iString_Start_Char) = 0, 1, InStr(BackStr, iString_Start_Char))))
                             ReturnStr = Mid$(BackStr, 1, iTotal_String_Len)
                             If Len(ReturnStr) <> iTotal_String_Len Then
                                 GoTo aa

@@ -706,7 +706,7 @@ Public Class clsConnection
                 End If
                 Access_Con.Open()
 
-                iResult = GetMaxCode("iKey", "tblKey", "", DB.Comp, CStr(0))
+                iResult = GetMaxCode("iKey", "tblKey", "", DB.Comp, "0")
                 ExecuteReader_Access(" Update tblKey Set iKey = " & Val(iResult), DB.Comp)
                 If Access_Con.State = ConnectionState.Open Then
                     Access_Con.Close()
