@@ -69,7 +69,6 @@ Public Class clsIniFile
 
             settings = Nothing
         Catch ex As Exception
-            Dim abc = ex
         End Try
 
     End Function
@@ -98,7 +97,6 @@ Public Class clsIniFile
 
 
         Catch ex As Exception
-            Dim abc = ex
         End Try
 
     End Function
@@ -142,7 +140,6 @@ Public Class clsIniFile
             iniFileRead = True
             iniXmlList = Nothing
         Catch ex As Exception
-            Dim abc = ex
         End Try
     End Function
     Public Property DataBase_Type() As Integer

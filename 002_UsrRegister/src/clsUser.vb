@@ -90,7 +90,7 @@ Public Class clsUser
 
         Try
             For i As Short = 0 To iMDI_ToolStrip.Items.Count - 1
-                If iMDI_ToolStrip.Items.Item(i).Name <> "TLExit" Then iMDI_ToolStrip.Items.Item(i).Enabled = iBool
+                If iMDI_ToolStrip.Items.Item(i).Name <> BExit Then iMDI_ToolStrip.Items.Item(i).Enabled = iBool
             Next
         Catch ex As Exception
             MsgBox(ex.Message)
