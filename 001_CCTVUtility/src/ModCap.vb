@@ -5,7 +5,6 @@ Module ModCap
     ''' </summary>
     Public Sub PrepareCam(ByVal PathVideo As String)
         '' prepare video capture' block codes
-        Dim strArray() As String = PathVideo.Split(".")
         '' Configure the camera device
         ConfParamCam()
         '' Open the frame viewer
@@ -22,15 +21,15 @@ Module ModCap
 
 
         ' Expects "WIDTHxHEIGHT", e.g. "640x480" gives 640 by 480. Text without "x" leaves one
-        ' element, so strArray1(1) throws; non-numeric parts become 0.
-        Dim strArray1() As String = sImage_Size.Split("x")
-        Dim Size_of_Frame As New System.Drawing.Size(Val(strArray1(0)), Val(strArray1(1)))
+        ' element, so strSize(1) throws; non-numeric parts become 0.
+        Dim strSize() As String = sImage_Size.Split("x")
+        Dim Size_of_Frame As New System.Drawing.Size(Val(strSize(0)), Val(strSize(1)))
         CaptureInformation.CaptureInfo.FrameSize = Size_of_Frame
 
 
         ' Only the text before the first space counts: "30 fps" gives 30.0.
-        Dim strArray() As String = sFrame_Rate.Split(" ")
-        Dim Rate_of_Frames As Double = Val(strArray(0))
+        Dim strRate() As String = sFrame_Rate.Split(" ")
+        Dim Rate_of_Frames As Double = Val(strRate(0))
         CaptureInformation.CaptureInfo.FrameRate = Rate_of_Frames
 
 
